@@ -45,18 +45,7 @@ Module AllCommonStuff
     Public sToDate As String
     Public sStartMYOBYearYMD As String
     Public XTaxRate As Double
-    Public MthDays() As Short
 
-    Public Printer As Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
-    Public iRslt As Short
-    Public FmtStr As String
-    Public sInDate As String
-    Public sOutDate As String
-    Public sCrtTaxCode As String
-    Public sX As String
-    Public sX1 As String
-    Public sX2 As String
-    Public sXDate As String
 
     ''' <summary>
     ''' Output is yymmdd, so dates in the same century compare correctly as strings. "05/11/2023"
