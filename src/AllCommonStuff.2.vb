@@ -206,7 +206,7 @@ Partial Module AllCommonStuff
             UsingProgramDataFolder = False
         Else
             ' Newer Windows keeps data in a fixed ProgramData folder, created below if missing.
-            ProgramDataFolder = "C:\ProgramData\CharityReports"
+            ProgramDataFolder = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "CharityReports")
             UsingProgramDataFolder = True
         End If
 
@@ -217,7 +217,7 @@ Partial Module AllCommonStuff
         End If
 
         ' This cache folder is created on every Windows version, whichever data folder was chosen.
-        ProgramFileFolder = "C:\ProgramData\WinFileCache"
+        ProgramFileFolder = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "WinFileCache")
         If Not DirExists(ProgramFileFolder) Then
             MkDir(ProgramFileFolder)
         End If

@@ -51,7 +51,7 @@ Partial Module AllCommonStuff
         sFullFile = OneReport.CDLSave.FileName
         For iPos = Len(sFullFile) To 1 Step -1
             sX = Mid(sFullFile, iPos, 1)
-            If sX = "\" Then Exit For
+            If sX = IO.Path.DirectorySeparatorChar Then Exit For
         Next
 
         ' iPos ends at 0 when no backslash is found, and then NewOutPath is left unchanged.
@@ -286,7 +286,7 @@ Partial Module AllCommonStuff
         N = Len(sXData)
         For I = N To 1 Step -1
             S = Mid(sXData, I, 1)
-            If S = "\" Then sXPath = Left(sXData, I) : sXFile = Mid(sXData, I + 1) : Exit For
+            If S = IO.Path.DirectorySeparatorChar Then sXPath = Left(sXData, I) : sXFile = Mid(sXData, I + 1) : Exit For
         Next
     End Sub
 

@@ -474,12 +474,12 @@ L0:
         If FmtStr = "" Then
             FixPath = FmtStr
         Else
-            ' The result always ends in exactly one backslash, so "C:\Data\\" gives "C:\Data\". An
-            ' empty path stays empty.
-            Do While Right(FmtStr, 1) = "\"
+            ' The result always ends in exactly one path separator (a backslash on Windows), so
+            ' "C:\Data\\" gives "C:\Data\". An empty path stays empty.
+            Do While Right(FmtStr, 1) = IO.Path.DirectorySeparatorChar
                 FmtStr = Left(FmtStr, Len(FmtStr) - 1)
             Loop
-            FixPath = FmtStr + "\"
+            FixPath = FmtStr + IO.Path.DirectorySeparatorChar
         End If
     End Function
 

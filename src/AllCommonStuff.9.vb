@@ -38,38 +38,32 @@ Partial Module AllCommonStuff
             If AccountsLoadedByID = True Then
                 AcSub = BinarySearch(DataTransfer.AcCode, sCrtAcCode, TotAcSub)
             Else
-                With DataTransfer
                     ' Loops start at 1, so entry 0 is never matched; they also overwrite the
                     ' module-level I.
                     For I = 1 To TotAcSub 'Just search linearly
-                        If .AcCode(I) = sCrtAcCode Then
+                        If AcCode(I) = sCrtAcCode Then
                             AcSub = I
                             Exit For
                         End If
                     Next I
-                End With
             End If
         Else
             If AccountsLoadedByID = True Then
                 AcSub = BinarySearch(AcID, CrtAccountID, TotAcSub)
             Else
-                With DataTransfer
                     For I = 1 To TotAcSub 'Just search linearly
                         If AcID(I) = CrtAccountID Then
                             AcSub = I
                             Exit For
                         End If
                     Next I
-                End With
             End If
         End If
 
         ' AcSub of 0 or -1 both mean not found, and code and name are then blanked.
         If AcSub > 0 Then 'Assigns account values to sCrtAcCode
-            With DataTransfer
-                sCrtAcCode = .AcCode(AcSub)
-                sCrtAcName = .AcName(AcSub)
-            End With
+                sCrtAcCode = AcCode(AcSub)
+                sCrtAcName = AcName(AcSub)
         Else
             sCrtAcCode = ""
             sCrtAcName = ""
@@ -83,10 +77,8 @@ Partial Module AllCommonStuff
         AcSub = BinarySearch(DataTransfer.AcCode, sCrtAcCode, TotAcSub)
 
         If AcSub > 0 Then 'Assigns account values to sCrtAcCode
-            With DataTransfer
-                sCrtAcCode = .AcCode(AcSub)
-                sCrtAcName = .AcName(AcSub)
-            End With
+                sCrtAcCode = AcCode(AcSub)
+                sCrtAcName = AcName(AcSub)
         End If
     End Sub
 
@@ -94,20 +86,16 @@ Partial Module AllCommonStuff
 
         AcSub = 0 'Assume no account for charity account details (contact details)
 
-        With DataTransfer
             For I = 1 To TotAcSub 'Just search linearly
-                If .AcCode(I) = sCrtAcCode Then
+                If AcCode(I) = sCrtAcCode Then
                     AcSub = I
                     Exit For
                 End If
             Next I
-        End With
 
         If AcSub > 0 Then 'Assigns account values to sCrtAcCode
-            With DataTransfer
-                sCrtAcCode = .AcCode(AcSub)
-                sCrtAcName = .AcName(AcSub)
-            End With
+                sCrtAcCode = AcCode(AcSub)
+                sCrtAcName = AcName(AcSub)
         End If
     End Sub
 
@@ -346,13 +334,13 @@ Line002:
         ' can end.
         XLWB.Close()
 
-        Marshal.ReleaseComObject(XLWS)
-        Marshal.ReleaseComObject(XLWB)
+        If Marshal.IsComObject(XLWS) Then Marshal.ReleaseComObject(XLWS)
+        If Marshal.IsComObject(XLWB) Then Marshal.ReleaseComObject(XLWB)
         XLWS = Nothing
         XLWB = Nothing
 
         XLAPP.Quit()
-        Marshal.ReleaseComObject(XLAPP)
+        If Marshal.IsComObject(XLAPP) Then Marshal.ReleaseComObject(XLAPP)
         XLAPP = Nothing
 
         ExcelFileOpen = 0

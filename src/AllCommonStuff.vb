@@ -334,6 +334,7 @@ Partial Module AllCommonStuff
     ''' </summary>
     Public RptNames() As String
     Public RptSub() As Short
+    Public Lorlaro As Boolean                                 ' read by the demo limits; never set
     Public RegOkay As Short                                   ' 1 = User is Registered
     Public RepeatHeadings As Short                            ' 1 = repeat headings at start of each page
     Public ReportbyCustomer As Short
@@ -1267,6 +1268,16 @@ Partial Module AllCommonStuff
     ''' page do not survive the conversion. dwData is an Integer, so a Short such as HelpContextID
     ''' widens into it without loss.
     ''' </summary>
-    Public Declare Ansi Function HtmlHelp Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hwndCaller As Integer, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As Integer) As Integer
+    Private Declare Ansi Function HtmlHelpA Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hwndCaller As Integer, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As Integer) As Integer
+
+    ''' <summary>
+    ''' Every help call comes here. Where hhctrl.ocx cannot be loaded the failure is reported
+    ''' through Err.Description, as Help &gt; Contents reports it, instead of raising.
+    ''' </summary>
+    Public Function HtmlHelp(ByVal hwndCaller As Integer, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As Integer) As Integer
+        On Error Resume Next
+        HtmlHelp = HtmlHelpA(hwndCaller, pszFile, uCommand, dwData)
+        If Err.Number Then MsgBox(Err.Description)
+    End Function
 
 End Module

@@ -154,7 +154,7 @@ Friend Class FilterJBPLM
 				' "old.dat"; with no backslash sX is unchanged.
 				I = Len(sX)
 				Do While I >= 1
-					If Mid(sX, I, 1) = "\" Then
+					If Mid(sX, I, 1) = IO.Path.DirectorySeparatorChar Then
 						sX = Mid(sX, I + 1)
 						Exit Do
 					End If

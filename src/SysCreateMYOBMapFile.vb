@@ -905,12 +905,12 @@ Module SysCreateMYOBMapFile
 
         ' Each COM object is released and Excel is quit, so no Excel process started here is left
         ' running after the read.
-        Runtime.InteropServices.Marshal.ReleaseComObject(XLWS)
+        If Runtime.InteropServices.Marshal.IsComObject(XLWS) Then Runtime.InteropServices.Marshal.ReleaseComObject(XLWS)
         XLWB.Close()
-        Runtime.InteropServices.Marshal.ReleaseComObject(XLWB)
+        If Runtime.InteropServices.Marshal.IsComObject(XLWB) Then Runtime.InteropServices.Marshal.ReleaseComObject(XLWB)
         XLWB = Nothing
         XLAPP.Quit()
-        Runtime.InteropServices.Marshal.ReleaseComObject(XLAPP)
+        If Runtime.InteropServices.Marshal.IsComObject(XLAPP) Then Runtime.InteropServices.Marshal.ReleaseComObject(XLAPP)
         XLAPP = Nothing
         MapCodesHaveBeenRead = True
 

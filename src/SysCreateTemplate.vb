@@ -95,9 +95,9 @@ Module SysCreateTemplate
         If TierLevel = 3 Then
             With XLWB
                 .Sheets(1).Name = "Contents"
-                .Worksheets.Add()
+                .Worksheets.Add(After:=XLWB.Worksheets(XLWB.Worksheets.Count))
                 .Sheets(2).Name = "Entity Info"
-                .Worksheets.Add()
+                .Worksheets.Add(After:=XLWB.Worksheets(XLWB.Worksheets.Count))
                 .Sheets(3).Name = "SSP"
                 .Worksheets.Add(After:=XLWB.Worksheets(XLWB.Worksheets.Count))
                 .Sheets(4).Name = "SFPER"
