@@ -157,9 +157,9 @@ Partial Module AllCommonStuff
     ' are written. Plain-text passwords are never written to the file.
     If Not Preferences.RetainPW Then
       APIPassword = ""
-      ODBCPassword = ""
+      DataSource.ODBCPassword = ""
     Else
-      ODBCEncrypted = Encrypt(ODBCPassword)
+      ODBCEncrypted = Encrypt(DataSource.ODBCPassword)
       APIPW = Encrypt(APIPassword)
     End If
 
@@ -197,9 +197,9 @@ Partial Module AllCommonStuff
     PrintLine(1, "IncludeDetails=" & IncludeDetails)
     PrintLine(1, "IncludeJournals=" & IncludeJournals)
     PrintLine(1, "IncludeLastYear=" & IncludeLastYear)
-    ' Boolean settings are written as the words True or False. Short and Integer settings are
-    ' written as digits.
-    PrintLine(1, "IncludePaidOnly=" & IncludePaidOnly)
+    ' Boolean settings are written as -1 or 0, as the default file has them, for Val to read back.
+    ' Short and Integer settings are written as digits.
+    PrintLine(1, "IncludePaidOnly=" & CShort(IncludePaidOnly))
     PrintLine(1, "IncomeAccounts=" & IncomeAccounts)
     PrintLine(1, "BodyFont=" & BodyFont)
     PrintLine(1, "LastFromDate=" & LastFromDate)
@@ -219,13 +219,13 @@ Partial Module AllCommonStuff
     PrintLine(1, "MYDot=" & Preferences.MyDot)
     PrintLine(1, "MYDotChoice=" & Preferences.MyDotChoice)
     PrintLine(1, "NewPageFlag=" & NewPageFlag)
-    PrintLine(1, "ODBCMode=" & ODBCMode)
-    PrintLine(1, "ODBCUserID=" & ODBCUserID)
+    PrintLine(1, "ODBCMode=" & DataSource.ODBCMode)
+    PrintLine(1, "ODBCUserID=" & DataSource.ODBCUserID)
 
     PrintLine(1, "ODBCPassword=" & ODBCEncrypted)
-    PrintLine(1, "ODBCDataFile=" & ODBCDataFile)
-    PrintLine(1, "ODBCProduct=" & ODBCProduct)
-    PrintLine(1, "ODBCDriver=" & ODBCDriver)
+    PrintLine(1, "ODBCDataFile=" & DataSource.ODBCDataFile)
+    PrintLine(1, "ODBCProduct=" & DataSource.ODBCProduct)
+    PrintLine(1, "ODBCDriver=" & DataSource.ODBCDriver)
 
     PrintLine(1, "PercentDecimals=" & PercentDecimals)
 
@@ -233,7 +233,7 @@ Partial Module AllCommonStuff
     PrintLine(1, "PrintHeadingLeft=" & PrintHeadingLeft)
     PrintLine(1, "PrintToPrinter=" & PrintToPrinter)
     PrintLine(1, "PrintLastYear=" & PrintLastYear)
-    PrintLine(1, "PrintYTD=" & PrintYTD)
+    PrintLine(1, "PrintYTD=" & CShort(PrintYTD))
     PrintLine(1, "QtyDecimals=" & QtyDecimals)
 
     'Note: ReportOutputType may be obsolete
@@ -265,10 +265,10 @@ Partial Module AllCommonStuff
     PrintLine(1, "ShowMapCodes=" & ShowMapCodes)
 
     'Ignore - this was for Reporting Tool Sort
-    PrintLine(1, "SortByDecrease=" & SortbyDecrease)
-    PrintLine(1, "SortByIncrease=" & SortbyIncrease)
-    PrintLine(1, "SortByJob=" & SortbyJob)
-    PrintLine(1, "SortByName=" & SortbyName)
+    PrintLine(1, "SortByDecrease=" & CShort(SortbyDecrease))
+    PrintLine(1, "SortByIncrease=" & CShort(SortbyIncrease))
+    PrintLine(1, "SortByJob=" & CShort(SortbyJob))
+    PrintLine(1, "SortByName=" & CShort(SortbyName))
 
     PrintLine(1, "SpacesforZeroValues=" & SpacesforZeroValues)
 

@@ -66,7 +66,7 @@ Partial Module AllCommonStuff
 
 		If sParameter = "ODBCMode" Then DataSource.ODBCMode = sValue
 		If sParameter = "ODBCUserID" Then DataSource.ODBCUserID = sValue
-		If sParameter = "ODBCPassword" Then DataSource.ODBCPassword = sValue
+		If sParameter = "ODBCPassword" Then DataSource.ODBCPassword = MYOBODBC.Decrypt(sValue)
 		If sParameter = "ODBCDataFile" Then DataSource.ODBCDataFile = sValue
 		If sParameter = "ODBCProduct" Then DataSource.ODBCProduct = sValue
 		If sParameter = "ODBCDriver" Then DataSource.ODBCDriver = sValue
@@ -115,13 +115,6 @@ Partial Module AllCommonStuff
 		If sParameter = "UserName" Then UserName = sValue
 		If sParameter = "YearStarts" Then YearStarts = sValue
 		If sParameter = "DebugMode" Then DebugMode = sValue
-
-	End Sub
-
-	Public Sub AssignValue(ByRef sX As Object)
-		N = InStr(sX, "=")
-		Dim sParameter As String = Left(sX, N - 1)
-		Dim sValue As String = Mid(sX, N + 1)
 		' The colon keeps the backslash check inside the Then clause, so it runs only for MYOBPATH
 		' lines. The key match ignores case. "C:\MYOB" becomes "C:\MYOB\", and a path that already
 		' ends in "\" is left as it is.

@@ -1271,13 +1271,12 @@ Partial Module AllCommonStuff
     Private Declare Ansi Function HtmlHelpA Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hwndCaller As Integer, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As Integer) As Integer
 
     ''' <summary>
-    ''' Every help call comes here. Where hhctrl.ocx cannot be loaded the failure is reported
-    ''' through Err.Description, as Help &gt; Contents reports it, instead of raising.
+    ''' Every help call comes here. Where hhctrl.ocx cannot be loaded the failure is left in Err
+    ''' instead of raising: Help &gt; Contents reports it from there, F1 goes on without help.
     ''' </summary>
     Public Function HtmlHelp(ByVal hwndCaller As Integer, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As Integer) As Integer
         On Error Resume Next
         HtmlHelp = HtmlHelpA(hwndCaller, pszFile, uCommand, dwData)
-        If Err.Number Then MsgBox(Err.Description)
     End Function
 
 End Module

@@ -341,8 +341,8 @@ Module MYOBODBC
 
         Dim ReturnCode As Integer
         Dim szShortDate As String
-        ReturnCode = GetSystemDefaultLCID()
-        szShortDate = UCase(GetLocaleString(LOCALE_SSHORTDATE))
+        ReturnCode = System.Globalization.CultureInfo.CurrentCulture.LCID
+        szShortDate = UCase(System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern)
         If Left(szShortDate, 1) = "D" And szShortDate <> "DD/MM/YYYY" Then
             AllCommonStuff.sX = "This software requires your Windows date format to be 'dd/MM/yyyy' " & vbCr
             AllCommonStuff.sX = AllCommonStuff.sX & "Currently set to " & szShortDate & "    If you want to change it yourself ... " & vbCr & vbCr
@@ -351,8 +351,9 @@ Module MYOBODBC
             AllCommonStuff.sX = AllCommonStuff.sX & "Would you like this software to change it now ? " & vbCr
             AllCommonStuff.iMsgR = MsgBox(AllCommonStuff.sX, vbYesNo, "Date Format Error")
             If AllCommonStuff.iMsgR = vbYes Then
-                SetLocaleInfo(ReturnCode, LOCALE_SSHORTDATE, "dd/MM/yyyy")
-                PostMessage(HWND_BROADCAST, WM_SETTINGCHANGE, 0, 0) 'do I really need this line ???
+                Dim DateCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture.Clone()
+                DateCulture.DateTimeFormat.ShortDatePattern = "dd/MM/yyyy"
+                System.Threading.Thread.CurrentThread.CurrentCulture = DateCulture
             Else
             End If
         End If
@@ -364,8 +365,9 @@ Module MYOBODBC
             AllCommonStuff.sX = AllCommonStuff.sX & "Would you like this software to change it now ? " & vbCr
             AllCommonStuff.iMsgR = MsgBox(AllCommonStuff.sX, vbYesNo, "Date Format Error")
             If AllCommonStuff.iMsgR = vbYes Then
-                SetLocaleInfo(ReturnCode, LOCALE_SSHORTDATE, "mm/dd/yyyy")
-                PostMessage(HWND_BROADCAST, WM_SETTINGCHANGE, 0, 0) 'do I really need this line ???
+                Dim DateCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture.Clone()
+                DateCulture.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
+                System.Threading.Thread.CurrentThread.CurrentCulture = DateCulture
             Else
             End If
         End If
@@ -375,6 +377,7 @@ Module MYOBODBC
         AllCommonStuff.MainCardsRead = False
         AllCommonStuff.MainItemsRead = False
         AllCommonStuff.MainJobsRead = False
+        AllCommonStuff.AccountsLoadedByID = False
 
         If Left(szShortDate, 1) = "M" Then AllCommonStuff.WinDateFormat = "MDY" Else AllCommonStuff.WinDateFormat = "DMY" ' Windows is M-D-Y or D-M-Y
         If AllCommonStuff.ProgressShowing Then

@@ -12,18 +12,6 @@ Public Class Main_Form
 
     Dim NbrARFiles As Short 'Number of Accounting Right data files
 
-    ''' <summary>
-    ''' This uses the ANSI entry point of hhctrl.ocx. The callers pass 0 as the window handle, so
-    ''' help opens with no owner window.
-    ''' </summary>
-    Private Declare Function HtmlHelp Lib "hhctrl.ocx" _
-    Alias "HtmlHelpA" _
-    (ByVal hwndCaller As Integer, _
-    ByVal pszFile As String, _
-    ByVal uCommand As Integer, _
-    ByVal dwData As Integer) _
-    As Integer
-
     Private Sub Main_Form_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         ' Esc (27) closes the form. Other keys are written back unchanged, and Handled is set only
         ' when the code is 0.
@@ -165,7 +153,7 @@ Public Class Main_Form
             End If
         End If
 
-        If LockTest Then iNbr = MsgBox("You have the Lock Test active")
+        If RegNbr.LockTest Then iNbr = MsgBox("You have the Lock Test active")
         ' The version is built as Major "." Minor, with Build and MinorRevision appended without
         ' separators. For example, 2.1 build 3 revision 4 gives "2.134", which Val reads as 2.134.
         ' A Major of 0 gives a value below 1, which triggers the exit below.
@@ -263,14 +251,12 @@ Public Class Main_Form
         StatusBar1.Panels(2).Text = Today
     End Sub
 
-    Private Sub Main_Form_FormClosed(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs)
-
+    Private Sub Main_Form_FormClosed(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        Closedown()
     End Sub
 
     Private Sub CmdExit_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmdExit.Click
-        ' Closedown runs before the form closes, so it runs whichever exit path is used.
-        Closedown()
-
+        ' Closedown runs in FormClosed, so it runs whichever exit path is used.
         Me.Close()
     End Sub
 
@@ -278,7 +264,6 @@ Public Class Main_Form
         Diagnostics.ShowDialog()
     End Sub
     Public Sub MnuExit_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuExit.Click
-        Closedown()
         Me.Close()
     End Sub
     Public Sub MnuCompInfo_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuCompInfo.Click

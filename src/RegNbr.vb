@@ -773,7 +773,11 @@ Top:
         Dim fileSystemFlags As Integer = 0
         Dim serialNumber As Integer = 0
 
-        GetVolumeInformation(drivePath, volumeName, maxComponentLength, serialNumber, fileSystemFlags, 0, fileSystemName, 255)
+        ' Where kernel32 cannot be loaded the call fails as it can on Windows, and the serial stays 0.
+        Try
+            GetVolumeInformation(drivePath, volumeName, maxComponentLength, serialNumber, fileSystemFlags, 0, fileSystemName, 255)
+        Catch ex As DllNotFoundException
+        End Try
 
         volumeName = Strings.Left(volumeName, InStr(1, volumeName, vbNullChar) - 1)
         fileSystemName = Strings.Left(fileSystemName, InStr(1, fileSystemName, vbNullChar) - 1)

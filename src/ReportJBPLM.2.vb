@@ -7,14 +7,20 @@ Partial Module ReportJBPLM
     ''' Writes the subtotal or total row for the group just finished, rolls the group into the grand
     ''' totals, then clears the group totals and the colour request. Monthly reports (JBPLM, CTPLM)
     ''' fill twelve month columns plus YTD; period reports (JBPLS, CTPLS) fill period, YTD and
-    ''' last-year columns.
+    ''' last-year columns. The row is named after the section just closed, "P" rows after the
+    ''' surplus, and closing the cost of sales adds the Gross Profit row.
     ''' </summary>
-    Private Sub PrintSummary()
+    Private Sub NewSubTotalLine()
 
         If PrintingGP And PrintToFile Then
-
-
+            sCrtAcName = "Gross Profit"
+        ElseIf sLastAcType = "P" Then
+            sCrtAcName = SectionHeading(6)
+        Else
+            sCrtAcName = "Total " & SectionHeading(InStr("45689", sLastAcType))
         End If
+        If Not PrintingGPOPEB And (sLastAcType = "4" Or sLastAcType = "8") Then PLMGrandTotLastYear += PLMGroupTotLastYear
+        If Not PrintingGPOPEB And (sLastAcType = "5" Or sLastAcType = "6" Or sLastAcType = "9") Then PLMGrandTotLastYear -= PLMGroupTotLastYear
 
         ' At print level 1 a monthly row is neither drawn nor written, but the loop below still
         ' adds its totals to the grand totals and clears them.
@@ -445,5 +451,14 @@ Partial Module ReportJBPLM
         For I = 1 To 13
             GroupTot(I) = 0
         Next
+        If sLastAcType = "5" Then
+            sLastAcType = "P"
+            PrintingGP = True
+            PrintingGPOPEB = True
+            NewSubTotalLine()
+            PrintingGP = False
+            PrintingGPOPEB = False
+            sLastAcType = "5"
+        End If
     End Sub
 End Module

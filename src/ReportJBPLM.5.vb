@@ -73,6 +73,36 @@ Partial Module ReportJBPLM
         JobIsActive(TotJobSub) = -1                             '-1=True
     End Sub
 
+    ''' <summary>
+    ''' Finds the working row of (JobSub, AcSub), or adds it at the end with HeadingLine and
+    ''' TotalLine. Every working array grows by the same 100 rows, so one ArySub reads a row across
+    ''' all of them.
+    ''' </summary>
+    Private Sub JBPLM_FindArraySub(ByRef ArySub As Integer)
+        ArySub = 0
+        For I = 1 To TotArySub
+            If AryJobSub(I) = JobSub And AryAcSub(I) = AcSub Then ArySub = I : Exit For
+        Next
+        If ArySub = 0 Then
+            TotArySub += 1
+            If TotArySub > MaxArySub Then
+                MaxArySub += 100
+                ReDim Preserve AryAcSub(MaxArySub)
+                ReDim Preserve AryJobSub(MaxArySub)
+                ReDim Preserve AryCrtPd(MaxArySub)
+                ReDim Preserve AryAct12Mths(12, MaxArySub)
+                ReDim Preserve AryHdgLine(MaxArySub)
+                ReDim Preserve AryTotLine(MaxArySub)
+                ReDim Preserve AryLastYear(12, MaxArySub)
+            End If
+            ArySub = TotArySub
+            AryJobSub(ArySub) = JobSub
+            AryAcSub(ArySub) = AcSub
+            AryHdgLine(ArySub) = HeadingLine
+            AryTotLine(ArySub) = TotalLine
+        End If
+    End Sub
+
     Private Sub UpdateJobValues()
         If sCrtJobCode = "" Or JobSub < 1 Then Exit Sub
         If JobSub > 0 Then
@@ -215,7 +245,7 @@ Partial Module ReportJBPLM
         ReadingDBase.Msg.Text = "Requesting Job transactions ..."
         ReadingDBase.Show()
 
-        sCurrentFile = ODBCDataFile
+        sCurrentFile = DataSource.ODBCDataFile
 
         'read each Journal Transaction record. Selection is made in "GetRecordSet"
         'when Opening AcctRight

@@ -1,4 +1,93 @@
 Partial Module ReportJBPLM
+
+    ''' <summary>
+    ''' Working rows, one per (job, account) pair, indexed by ArySub from 1 to TotArySub and grown by
+    ''' JBPLM_FindArraySub. Index 0 is not used.
+    ''' </summary>
+    Dim AryAcSub() As Integer
+    Dim AryJobSub() As Integer
+    Dim AryHdgLine() As Short
+    Dim AryTotLine() As Short
+    Dim MTab() As Short
+    Dim ValidMthColNbr() As Short
+    Dim SectionHeading() As String
+    Dim HeadingCode() As String
+    Dim HeadingName() As String
+    Dim HeadingNeeded() As Boolean
+    Dim LastHeadingPrinted(4) As Boolean
+    Dim LastHeadingNeedsTotal(4) As Boolean
+    Dim JobMthSalesPLM(,) As Decimal
+    Dim JobYtdSalesPLM() As Decimal
+    Dim JobLastYtdSalesPLM() As Decimal
+    ' Excel column letters
+    Dim AcCodeCol As String
+    Dim AccountCol As String
+    Dim LAccount As String
+    Dim LoadingCol As String
+    Dim PercentageCol() As String
+    ' Values of the row being written
+    Dim ActPdV As Decimal
+    Dim ActYtdV As Decimal
+    Dim LastYearV As Decimal
+    Dim LastYearTotalV As Decimal
+    Dim LineTot As Decimal
+    Dim V As Decimal
+    Dim CrtLoading As Double
+    Dim sInDent As String
+    Dim sLastYearPC As String
+    Dim sTotal As String
+    ''' <summary>
+    ''' Monthly totals use 13 slots: 1 to 12 for month or week columns and 13 for the running total.
+    ''' </summary>
+    Dim GrandTot() As Decimal
+    Dim GroupTot() As Decimal
+    Dim SubTot() As Decimal
+    Dim PLMIncome() As Decimal
+    Dim PLMCostSales() As Decimal
+    Dim PLMExpenses() As Decimal
+    Dim PLMOtherInc() As Decimal
+    Dim PLMOtherExp() As Decimal
+    Dim PLMIncomeLastYear As Decimal
+    Dim PLMCostSalesLastYear As Decimal
+    Dim PLMExpensesLastYear As Decimal
+    Dim PLMOtherIncLastYear As Decimal
+    Dim PLMOtherExpLastYear As Decimal
+    Dim PLMGroupTotLastYear As Decimal
+    Dim PLMGrandTotLastYear As Decimal
+    Dim PLSIncomePD As Decimal, PLSIncomeYTD As Decimal, PLSIncomeLastYr As Decimal
+    Dim PLSCostSalesPD As Decimal, PLSCostSalesYTD As Decimal, PLSCostSalesLastYr As Decimal
+    Dim PLSExpensesPD As Decimal, PLSExpensesYTD As Decimal, PLSExpensesLastYr As Decimal
+    Dim PLSOtherIncPD As Decimal, PLSOtherIncYTD As Decimal, PLSOtherIncLastYr As Decimal
+    Dim PLSOtherExpPD As Decimal, PLSOtherExpYTD As Decimal, PLSOtherExpLastYr As Decimal
+    Dim PLSGroupTotActPd As Decimal, PLSGroupTotActYtd As Decimal, PLSGroupTotActLastYr As Decimal
+    Dim PLSGrandTotActPd As Decimal, PLSGrandTotActYtd As Decimal, PLSGrandTotActLastYr As Decimal
+    Dim SubTotActPd As Decimal, SubTotActYtd As Decimal, SubTotLastYear As Decimal
+    ' The account and job being written, and the last ones written
+    Dim CrtAcSub As Short
+    Dim CrtAcParentCode As String
+    Dim CrtParentAcLevel As Short
+    Dim CrtParentID As Integer
+    Dim ParentAcSub As Short
+    Dim LastAcLevel As Short
+    Dim LastAcParentCode As String
+    Dim LastParentAcLevel As Short
+    Dim LastParentID As Integer
+    Dim LastJobSub As Integer
+    Dim ActNameLen As Short
+    Dim DisplayLoadingPC As Short
+    Dim JobJustPrinted As Boolean
+    Dim JobsFound As Short
+    Dim PrintingGPOPEB As Boolean                   ' True while a Gross Profit row is written
+    Dim PrintRqd As Boolean
+    Dim SubTotLine As Short
+    Dim TotalSub As Integer
+    Dim UseLoading As Boolean
+    Dim sCopyFromDate As String
+    Dim sSavedODBCFromDate As String
+    Dim sSavedODBCToDate As String
+    Dim sSelectedJob As String                      ' Code of the only job ticked
+    Dim sThisYearTo As String
+
     Public Sub JBPLMReportModule(ByRef RptNo As String)
 
         ' All working arrays start with one element. Code below uses index 1 upward, so element 0
@@ -89,6 +178,7 @@ Partial Module ReportJBPLM
         NbrValidMths = 0
         sLastJobCode = ""
         sLastAcType = ""
+        sSelectedJob = ""
 
 TryjUST123PLM:
 
@@ -457,6 +547,9 @@ TryjUST123PLM:
         ' change.
         If NbrSelected = 1 Then
             NewPageFlag = True
+            For JobSub = 1 To TotJobSub
+                If AryTBItemSelected(JobSub) Then sSelectedJob = JobCode(JobSub)
+            Next
         End If
 
         ' A consolidated report takes its heading from ReportUserName and uses job code "CONS",
@@ -787,6 +880,7 @@ NoCategoryTrans:
             'Excel Column letter constants
             AcCodeCol = "A"
             AccountCol = "B"
+            LAccount = AccountCol
             ' Column letters are two characters each, with single letters padded by a leading
             ' space: " A" sits at positions 1-2, " C" at 5-6, and "AA" at 53-54. NextCol starting
             ' at 5 puts the first month in C, after the code and name columns. With 12 months and
@@ -1251,6 +1345,7 @@ LevelOneDone:
                 CrtAcParentCode = (AcParentCode(CrtAcSub))
                 ParentAcSub = BinarySearch(AcCode, CrtAcParentCode, TotAcSub)
                 CrtParentAcLevel = AcLevel(ParentAcSub)
+                CrtParentID = ParentAcSub
 
                 sX = sCrtAcName
                 If CrtAcParentCode <> LastAcParentCode Then
@@ -1289,9 +1384,6 @@ XTotLSTPD:
 
                     sLastAcType = sCrtAcType
                     sCrtAcName = AcName(CrtAcSub)
-                    For I = 1 To 13
-                        GroupTot(I) = 0
-                    Next I
                 End If
 
 DoDetailLine:
@@ -1905,5 +1997,102 @@ PrtTPLines:
 
     End Sub
 
+    ''' <summary>
+    ''' Writes the report heading and the column titles, and freezes the panes below them. With a
+    ''' page for each job, every later job gets a sheet of its own, because ReportHeading writes
+    ''' from row 1.
+    ''' </summary>
+    Private Sub DoNewPage()
+        TotLines = 0
+        If SomethingPrinted Then
+            XLWB.Worksheets.Add(After:=XLWB.Worksheets(XLWB.Worksheets.Count))
+            XLWS = XLWB.Worksheets(XLWB.Worksheets.Count)
+            XLWS.PageSetup.Orientation = PrnOrient
+        End If
+        If RptNo = "JBPLM" Or RptNo = "JBPLS" Then
+            HdgText = SingleJobDefinition & " Profit and Loss"
+        Else
+            HdgText = "Category Profit and Loss"
+        End If
+        If RptNo = "JBPLM" Or RptNo = "CTPLM" Then
+            HdgText = HdgText & " (Monthly)"
+            MergeCols = "BH"
+        Else
+            MergeCols = "B" & sRightCol
+        End If
+        ' The job goes in the heading when it has no bold row of its own.
+        HdgText2 = ""
+        If Consolidate Then
+            HdgText2 = ConsolidateReportHeading
+        ElseIf NewPageFlag Or sSelectedJob <> "" Then
+            HdgText2 = sCrtJobCode & "  " & sCrtJobName
+        End If
+        XLWS.PageSetup.FitToPagesTall = False
+        XLWS.PageSetup.FitToPagesWide = 1
+        XLWS.PageSetup.Zoom = False
+        NeedHdg = True
+        PageNbr = 0
+        NoDateStamp = True
+        ReportHeading(ShowPrtDialog, NeedHdg, NewPage, HdgText, HdgTabs, MergeCols, NoDateStamp, TotLines, PrnCopies, PrtCancelled)
+        If PrtCancelled Then Exit Sub
+
+        'Add the Headings line
+        XLWS.Cells(XLRow, AcCodeCol).ColumnWidth = 8
+        XLWS.Cells(XLRow, AccountCol).ColumnWidth = ActNameLen + 10
+        XLWS.Range(XLWS.Cells(XLRow, "A"), XLWS.Cells(XLRow, sRightCol)).Font.Bold = True
+        XLWS.Range(XLWS.Cells(XLRow, "C"), XLWS.Cells(XLRow, sRightCol)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlRight
+        XLWS.Cells(XLRow, AcCodeCol).Value = "Code"
+        XLWS.Cells(XLRow, AccountCol).Value = "Account"
+        If RptNo = "JBPLM" Or RptNo = "CTPLM" Then
+            ' Column N shows month FstMthPd + N - 1, wrapping after 12, or the N-th week end.
+            MthNbr = FstMthPd - 1
+            For N = 1 To NbrValidMths
+                MthNbr = MthNbr Mod 12 + 1
+                XLWS.Cells(XLRow, ValueCol(N)).ColumnWidth = NbrWdth + 2
+                If ColumnsWeekly Then
+                    XLWS.Cells(XLRow, ValueCol(N)).Value = "'" & Right(WeekEnd(N), 2) & "/" & Mid(WeekEnd(N), 5, 2)
+                Else
+                    XLWS.Cells(XLRow, ValueCol(N)).Value = MonthName(MthNbr, True)
+                End If
+                If IncludePercentCols Then XLWS.Cells(XLRow, PercentageCol(N)).Value = "%"
+            Next
+            XLWS.Cells(XLRow, TotalCol).ColumnWidth = NbrWdth + 2
+            XLWS.Cells(XLRow, TotalCol).Value = "Total"
+            If IncludePercentCols Then XLWS.Cells(XLRow, TotalPCCol).Value = "%"
+            If PrintLastYear Then
+                XLWS.Cells(XLRow, LastYearCol).ColumnWidth = NbrWdth + 2
+                XLWS.Cells(XLRow, LastYearCol).Value = "Last Year"
+                If IncludePercentCols Then XLWS.Cells(XLRow, LastYearPCCol).Value = "%"
+            End If
+        Else
+            XLWS.Cells(XLRow, ActPdCol).ColumnWidth = NbrWdth
+            XLWS.Cells(XLRow, ActPdCol).Value = "This Period"
+            If IncludePercentCols Then XLWS.Cells(XLRow, ActPdPcntCol).Value = "%"
+            If PrintYTD Or PrintLastYear Then
+                XLWS.Cells(XLRow, ActYtdCol).ColumnWidth = NbrWdth
+                If PrintYTD Then XLWS.Cells(XLRow, ActYtdCol).Value = "Year to Date" Else XLWS.Cells(XLRow, LastYearCol).Value = "Last Year"
+                If IncludePercentCols Then XLWS.Cells(XLRow, ActYtdPcntCol).Value = "%"
+            End If
+            If UseLoading And DisplayLoadingPC Then XLWS.Cells(XLRow, LoadingCol).Value = "Loading"
+        End If
+        XLRow = XLRow + 1
+        TotLines = TotLines + 1
+        XLWS.Range(XLWS.Cells(XLRow, "A"), XLWS.Cells(XLRow, sRightCol)).Font.Bold = False
+
+        ' A failed pane freeze is ignored so the report still finishes.
+        Try
+            XLWS.Range(XLWS.Cells(XLRow, "A"), XLWS.Cells(XLRow, "A")).Select()
+            XLAPP.ActiveWindow.FreezePanes = True
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Leaves a blank row.
+    ''' </summary>
+    Private Sub PrintSpace(ByRef TotLines As Short)
+        XLRow = XLRow + 1
+        TotLines = TotLines + 1
+    End Sub
 
 End Module

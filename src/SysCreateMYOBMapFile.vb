@@ -272,7 +272,7 @@ Module SysCreateMYOBMapFile
         If sCrtLD = "1" Then
             sAcClass = "Current Asset"
             If AcClassType(AcSub) = "Bank" Then sAcClass = "Bank"
-            If AcClassType(AcSub) = "AccountsReceivable" Then sAcClass = "Accounts Receivable"
+            If AcClassType(AcSub) = "AccountReceivable" Then sAcClass = "Accounts Receivable"
             If AcClassType(AcSub) = "OtherCurrentAsset" Then sAcClass = "Other Current Asset"
             If AcClassType(AcSub) = "FixedAsset" Then sAcClass = "Fixed Asset"
             If AcClassType(AcSub) = "OtherAsset" Then sAcClass = "Other Asset"
