@@ -164,7 +164,7 @@ Partial Module AllCommonStuff
     End If
 
     ' File number 1 is hard-coded, so nothing else may hold it open while this runs.
-    FileOpen(1, ProgramDataFolder & "\CRMSettings.Ini", OpenMode.Output)
+    FileOpen(1, FixPath(ProgramDataFolder) & "CRMSettings.Ini", OpenMode.Output)
 
     PrintLine(1, "APILocation=" & APILocation)
     PrintLine(1, "APIFileUID=" & APIFileUID)

@@ -336,8 +336,8 @@ Module CommonRoutines
     End Sub
     ''' <summary>
     ''' Reads one Balance Sheet report as of sBalanceDate, with year-end adjustments.
-    ''' ReadingLastYear decides which year column gets each AccountTotal. On a read error Okay is
-    ''' False and nothing is stored.
+    ''' ReadingLastYear decides which year column gets each AccountTotal. On a read error the
+    ''' message is shown, ExitOkay is False and nothing is stored.
     ''' </summary>
     Public Sub ReadBalanceSheet()
 
@@ -357,7 +357,8 @@ Module CommonRoutines
             ReadingDBase.Close()
             sX = "Unable to read the Balance Sheet for: " & sBalanceDate & vbCrLf
             sX = sX & SelreliaExceptionInterpreter.InterpretMYOBException(ex) & vbCrLf
-            Okay = False
+            N = MsgBox(sX, vbOKOnly, "Error reading Balance Sheet")
+            ExitOkay = False
             Exit Sub
         End Try
         sXDate = Left(xData.AsOfDate, 10)

@@ -353,6 +353,7 @@ Module MYOBODBC
             If AllCommonStuff.iMsgR = vbYes Then
                 Dim DateCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture.Clone()
                 DateCulture.DateTimeFormat.ShortDatePattern = "dd/MM/yyyy"
+                DateCulture.DateTimeFormat.DateSeparator = "/"
                 System.Threading.Thread.CurrentThread.CurrentCulture = DateCulture
             Else
             End If
@@ -367,6 +368,7 @@ Module MYOBODBC
             If AllCommonStuff.iMsgR = vbYes Then
                 Dim DateCulture As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture.Clone()
                 DateCulture.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
+                DateCulture.DateTimeFormat.DateSeparator = "/"
                 System.Threading.Thread.CurrentThread.CurrentCulture = DateCulture
             Else
             End If

@@ -42,6 +42,7 @@ Partial Module ReportJBPLM
             Next
             PLSGroupTotActPd = PLSGrandTotActPd
             PLSGroupTotActYtd = PLSGrandTotActYtd
+            PLSGroupTotActLastYr = PLSGrandTotActLastYr
         End If
         If (RptNo = "JBPLM" Or RptNo = "CTPLM") Then
             ' Starts one month early so the first increment lands on FstMthPd. With FstMthPd = 7

@@ -124,9 +124,6 @@ Partial Module ReportJBPLM
                 Case "9" : AccountTypeNbr = 5
             End Select
             If AccountTypeNbr > 0 Then
-                ' With Consolidate every job adds into row 1, so the report holds one combined
-                ' row.
-                If Consolidate Then JobSub = 1 'JobSub is used as a variable for ArraySub here
                 Call JBPLM_FindArraySub(ArySub)                 'find the right position in the array ,new or old row
                 If ArySub > 0 Then
                     If WinDateFormat = "DMY" Then

@@ -524,7 +524,7 @@ TryjUST123PLM:
         FilterTickBoxes.Text = JobDefinition
         sX = "Select your " & JobDefinition
         If Consolidate <> 0 Then
-            sX = sX & "for Consolidation"
+            sX = sX & " for Consolidation"
         End If
         If RptNo = "CTPLM" Or RptNo = "CTPLS" Then
             sX = "Select your Categories"
@@ -859,6 +859,31 @@ NoCategoryTrans:
                     'even if only 1 account found
                     JobManager(JobSub) = "COMBO"
                 End If
+            Next iSub
+        End If
+
+        ' Consolidating folds the rows of the other ticked jobs into those of the first ticked
+        ' job, account by account, so every account prints once. The folded rows are emptied.
+        If Consolidate Then
+            J = 0
+            For iSub = 1 To TotArySub
+                JobSub = AryJobSub(iSub)
+                If Not AryTBItemSelected(JobSub) Then Continue For
+                If J = 0 Then J = JobSub
+                If JobSub = J Then Continue For
+                JobSub = J
+                AcSub = AryAcSub(iSub)
+                HeadingLine = 0
+                TotalLine = 0
+                JBPLM_FindArraySub(ArySub)
+                AryCrtPd(ArySub) = AryCrtPd(ArySub) + AryCrtPd(iSub)
+                AryCrtPd(iSub) = 0
+                For I = 1 To 12
+                    AryAct12Mths(I, ArySub) = AryAct12Mths(I, ArySub) + AryAct12Mths(I, iSub)
+                    AryLastYear(I, ArySub) = AryLastYear(I, ArySub) + AryLastYear(I, iSub)
+                    AryAct12Mths(I, iSub) = 0
+                    AryLastYear(I, iSub) = 0
+                Next
             Next iSub
         End If
 

@@ -583,9 +583,8 @@ Module RptCashFlow
             sCrtUID = AryJnlUID(ArySub)
 
             ' Marks the bank accounts of this UID as active for the year in YearFlag. Only lines
-            ' that get past the Continue For tests above reach this step. The GoTo leaves both
-            ' loops as soon as the first line of the UID with a known account code has been
-            ' checked. So only that line's account can set a bank active.
+            ' that get past the Continue For tests above reach this step. Every line of the UID
+            ' with a known account code is checked, so a bank or card paid from is marked too.
             For J = 1 To TotJnlSub
 
                 If AryJnlUID(J) = sCrtUID Then
@@ -598,7 +597,7 @@ Module RptCashFlow
                                     If YearFlag = "LastYr" Then BankIsActiveLastYr(AcSub) = True
                                 End If
                             End If
-                            GoTo NextJnlLine
+                            Exit For
                         End If
                     Next
                 End If

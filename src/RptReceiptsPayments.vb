@@ -167,6 +167,7 @@ Module RptReceiptsPayments
             End If
         Next AcSub
 
+        ReDim BalSheetAcCode(TotAcSub), BalSheetBalanceThisYear(TotAcSub), BalSheetBalanceLastYear(TotAcSub)
         OpeningCashThisYear = 0
         ClosingCashThisYear = 0
         OpeningCashLastYear = 0

@@ -157,7 +157,7 @@ NxtAc:
             sYY = CStr(YY)
             sBalanceDate = sYY & "-" & sMM & "-" & sDD
             ReadingLastYear = -1
-            ReadProfitAndLoss()
+            ReadBalanceSheet()
         End If
 
         ' ExitOkay is checked only after both reads have run.
@@ -167,7 +167,7 @@ NxtAc:
         MaxReportSub = 0
         ReDim ReportCode(TotReportSub)
         ReDim ReportDescr(TotReportSub)
-        ReDim ReportAmountThisYear(TotReportSub)
+        ReDim ReportAmountThisYear(TotReportSub), ReportAmountLastYear(TotReportSub)
         ReDim ReportAcType(TotReportSub)
         For AcSub = 1 To TotAcSub
             sCrtAcCode = AcCode(AcSub)
@@ -495,7 +495,7 @@ NextAcct:
             'Resources are credit balances so need to flip sign
             If sCrtCode >= "SRC300" And sCrtCode <= "SRC390" Then
                 XLWS.Cells(XLRow, DescrCol).Value = sCrtDescr
-                TotThisYr = Math.Abs(TotThisYr)
+                TotThisYr = Math.Abs(TotThisYr) : TotLastYr = Math.Abs(TotLastYr)
                 XLWS.Cells(XLRow, AmountThisYrCol).Value = CStr(TotThisYr)
                 If IncludeLastYear Then
                     XLWS.Cells(XLRow, AmountLastYrCol).Value = CStr(TotLastYr)
