@@ -1,0 +1,63 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+
+''' <summary>
+''' Answers the program's message boxes while a test runs and keeps their texts. A test makes one
+''' around the code that may ask, and disposes of it at the end.
+''' </summary>
+Public Class MessageBoxes
+    Implements IDisposable
+
+    Public ReadOnly Texts As New List(Of String)
+    Public Answer As DialogResult = DialogResult.OK
+    Private WithEvents Watch As New Timer With {.Interval = 50}
+
+    Public Sub New(Optional Answer As DialogResult = DialogResult.OK)
+        Me.Answer = Answer
+        Watch.Start()
+    End Sub
+
+    Private Sub Watch_Tick(sender As Object, e As EventArgs) Handles Watch.Tick
+        For Each Box As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Box.GetType().Name = "MessageBoxForm" Then
+                Texts.Add(CStr(Box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Box)))
+                Box.DialogResult = Answer
+            End If
+        Next
+    End Sub
+
+    Public Function Said(Part As String) As Boolean
+        Return Texts.Any(Function(Text) Text.Contains(Part))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Watch.Stop()
+        Watch.Dispose()
+    End Sub
+End Class
+
+Friend Module Program
+    ''' <summary>The program's default form instances, as its own code reaches them.</summary>
+    Public ReadOnly Property Forms As Global.CharityReports.My.MyProject.MyForms
+        Get
+            Return Global.CharityReports.My.MyProject.Forms
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Starts the program's settings and connects to a sample company file as the connection
+    ''' dialog does. Returns whether the company was read.
+    ''' </summary>
+    Public Function Connect(CompanyName As String, Password As String) As Boolean
+        AMod1_Startup()
+        APILocation = "L"
+        Forms.DataSource.SetUpCompanyFileService()
+        APIDataFile = APICompanyFileService.GetRange().First(Function(File) File.Name = CompanyName)
+        APIUserID = "Administrator"
+        APIPassword = Password
+        APICredentials = New MYOB.AccountRight.SDK.CompanyFileCredentials(APIUserID, APIPassword)
+        Dim GotCompanyInfo As Boolean
+        Forms.DataSource.MakeAPIConnection(GotCompanyInfo)
+        Return GotCompanyInfo
+    End Function
+End Module
