@@ -272,6 +272,7 @@ NextMonthForPrinting:
                     sYtdPC = ""
                 End If
 
+                If PrintLastYear Then
                 TotV = JobLastYearSalesPLS(CrtJobSub)
                 If LevelTotalLastYr(CrtLevel) <> 0 And TotV <> 0 Then
                     Pcnt = System.Convert.ToDouble(LevelTotalLastYr(CrtLevel) / TotV * 100)
@@ -280,6 +281,7 @@ NextMonthForPrinting:
                     sYtdPC = Space(6) & FmtStr
                 Else
                     sYtdPC = ""
+                End If
                 End If
 
             End If

@@ -772,7 +772,7 @@ TryjUST123PLM:
                 sX = sYY & sMM
                 Okay = False
                 If Not PrintLastYear Then
-                    sX1 = Left(sThisYearFrom, 6)
+                    sX1 = Left(sStartYMD, 6)
                     sX2 = Left(sThisYearTo, 6)
                     If sX >= sX1 And sX <= sX2 Then
                         Okay = True
@@ -2082,7 +2082,7 @@ PrtTPLines:
                 If IncludePercentCols Then XLWS.Cells(XLRow, PercentageCol(N)).Value = "%"
             Next
             XLWS.Cells(XLRow, TotalCol).ColumnWidth = NbrWdth + 2
-            XLWS.Cells(XLRow, TotalCol).Value = "Total"
+            XLWS.Cells(XLRow, TotalCol).Value = "Year to Date"
             If IncludePercentCols Then XLWS.Cells(XLRow, TotalPCCol).Value = "%"
             If PrintLastYear Then
                 XLWS.Cells(XLRow, LastYearCol).ColumnWidth = NbrWdth + 2

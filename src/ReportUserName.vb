@@ -10,10 +10,8 @@ Friend Class ReportUserName
 	Private Sub ReportUserName_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         Me.StartPosition = FormStartPosition.CenterScreen
-        ' The last heading given is offered again; the first time a heading is made up.
-        If ConsolidateReportHeading <> "" Then
-            TxtHeading.Text = ConsolidateReportHeading
-        ElseIf RptNo = "CTPLM" Or RptNo = "CTPLS" Then
+        ' A heading is offered from the kind of report; it can be typed over.
+        If RptNo = "CTPLM" Or RptNo = "CTPLS" Then
             TxtHeading.Text = "Consolidated Categories"
         Else
             TxtHeading.Text = "Consolidated " & JobDefinition

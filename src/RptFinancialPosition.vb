@@ -695,10 +695,9 @@ Module RptFinancialPosition
 
                     End If
 
-                    ' Closing the non-current liabilities group writes Total Liabilities, Net
-                    ' Assets and the Accumulated Funds heading. This is the only place NetAssets
-                    ' is set.
-                    If AllCommonStuff.sLastAcType = "NCLIAB" Then
+                    ' Starting the equity group writes Total Liabilities, Net Assets and the
+                    ' Accumulated Funds heading. This is the only place NetAssets is set.
+                    If AllCommonStuff.sCrtAcType = "EQUITY" Then
                         AllCommonStuff.XLWS.Range(AllCommonStuff.XLWS.Cells(AllCommonStuff.XLRow, "A"),
                                     AllCommonStuff.XLWS.Cells(AllCommonStuff.XLRow, AllCommonStuff.sRightCol)).Font.Bold = True
                         AllCommonStuff.XLWS.Cells(AllCommonStuff.XLRow, AllCommonStuff.AmountThisYrCol).NumberFormat = "$##,###,###,##0;[Red]($###,###,##0)"
@@ -994,8 +993,7 @@ SkipAcct:
     ''' This closes the statement with a line above and a double line under the current row; the
     ''' borders are drawn whether or not the total is written. Total Accumulated Funds is written
     ''' only when the last printed group was equity. It shows NetAssets, not a sum of the equity
-    ''' rows, so it is 0 when no non-current liabilities group was closed, since ReDim cleared
-    ''' NetAssets at the start of the run.
+    ''' rows.
     ''' </summary>
     Private Sub PrintSummary()
 
