@@ -1,7 +1,7 @@
 Public Class ConnectionTests
     <Fact>
     Public Sub ConnectingReadsTheCompanyItsYearAndLinkedAccounts()
-        Using Boxes As New MessageBoxes
+        Using Boxes As New Dialogs
             Assert.True(Connect("Kowhai Community Trust", "kowhai"))
         End Using
         Assert.Equal("Kowhai Community Trust", ReportCompany)
@@ -14,7 +14,7 @@ Public Class ConnectionTests
 
     <Fact>
     Public Sub AWrongPasswordIsRefusedWithTheProgramsMessage()
-        Using Boxes As New MessageBoxes
+        Using Boxes As New Dialogs
             Assert.False(Connect("Harbourside Animal Rescue", "wrong"))
             Assert.True(Boxes.Said("Invalid Username or Password"))
         End Using
@@ -23,7 +23,7 @@ Public Class ConnectionTests
 
     <Fact>
     Public Sub OpeningAnotherFileDropsTheAccountsOfTheFirst()
-        Using Boxes As New MessageBoxes
+        Using Boxes As New Dialogs
             Connect("Kowhai Community Trust", "kowhai")
             AccountsLoadedByID = True
             Connect("Harbourside Animal Rescue", "rescue")

@@ -5,7 +5,7 @@ Public Class RegistrationTests
     Public Sub AKeyNotMadeForThisLockIsRefused(Key As String)
         AMod1_Startup()
         Dim Registration As New RegNbr
-        Using Boxes As New MessageBoxes
+        Using Boxes As New Dialogs
             Registration.Show()
             Registration.TxtKeyBox.Text = Key
             Registration.cmdValidate.PerformClick()

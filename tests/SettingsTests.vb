@@ -33,7 +33,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub TheNextStartReopensTheSavedFileAndTheButtonsFollowTheTier()
         Dim Main As Main_Form
-        Using Boxes As New MessageBoxes
+        Using Boxes As New Dialogs
             Assert.True(Connect("Kowhai Community Trust", "kowhai"))
             Forms.Preferences.RetainPW = -1
             Closedown()

@@ -2,14 +2,17 @@ Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>
-''' Answers the program's message boxes while a test runs and keeps their texts. A test makes one
-''' around the code that may ask, and disposes of it at the end.
+''' Answers the program's message boxes and dialogs while a test runs, as a user would, and keeps the
+''' message boxes' texts. A test makes one around the code that may ask, tells it how to answer each
+''' dialog (by the form's class name), and disposes of it at the end.
 ''' </summary>
-Public Class MessageBoxes
+Public Class Dialogs
     Implements IDisposable
 
     Public ReadOnly Texts As New List(Of String)
     Public Answer As DialogResult = DialogResult.OK
+    Private ReadOnly Handlers As New Dictionary(Of String, Action(Of Form))
+    Private ReadOnly Answered As New HashSet(Of Form)
     Private WithEvents Watch As New Timer With {.Interval = 50}
 
     Public Sub New(Optional Answer As DialogResult = DialogResult.OK)
@@ -17,11 +20,21 @@ Public Class MessageBoxes
         Watch.Start()
     End Sub
 
+    ''' <summary>Each time a form of this class comes up, Handler fills it in and closes it.</summary>
+    Public Sub Handle(FormName As String, Handler As Action(Of Form))
+        Handlers(FormName) = Handler
+    End Sub
+
     Private Sub Watch_Tick(sender As Object, e As EventArgs) Handles Watch.Tick
-        For Each Box As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Box.GetType().Name = "MessageBoxForm" Then
-                Texts.Add(CStr(Box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Box)))
-                Box.DialogResult = Answer
+        Answered.RemoveWhere(Function(Shown) Not Shown.Visible)
+        For Each Shown As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not Shown.Visible Or Answered.Contains(Shown) Then Continue For
+            If Shown.GetType().Name = "MessageBoxForm" Then
+                Texts.Add(CStr(Shown.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Shown)))
+                Shown.DialogResult = Answer
+            ElseIf Handlers.ContainsKey(Shown.GetType().Name) Then
+                Answered.Add(Shown)
+                Handlers(Shown.GetType().Name)(Shown)
             End If
         Next
     End Sub
