@@ -114,8 +114,12 @@ Partial Module AllCommonStuff
           If OutputFileAction = "PDF" And SomethingPrinted Then
             ' LeaveExcelClosed also controls whether a PDF is reopened.
             If Not LeaveExcelClosed Then
-              ' This opens the file with whatever program Windows associates with its extension.
-              System.Diagnostics.Process.Start(OutputFilePath & OutputFileName)
+              ' This opens the file with whatever program the system associates with its
+              ' extension; where none is (Mono has no such association), the file is left closed.
+              Try
+                System.Diagnostics.Process.Start(OutputFilePath & OutputFileName)
+              Catch ex As System.ComponentModel.Win32Exception
+              End Try
 
             End If
           End If

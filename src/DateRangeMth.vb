@@ -279,6 +279,7 @@ Friend Class DateRangeMth
 
     Private Sub Cancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Cancel.Click
         ExitOkay = False
+        OnlyToNeeded = 0
         Me.Close()
 
     End Sub

@@ -14,7 +14,7 @@ Public Class FilePath
         End If
         CDLOpen.FileName = TargetFile
         If TargetType = "EXCEL" Then
-            CDLOpen.Filter = "Excel files (*.xlsx;*.xls)|*.xlsx;*.xls|All files (*.*)|*.*"
+            CDLOpen.Filter = "Excel files (*.xlsx;*.xls)|*.xlsx;*.xls;*.XLSX;*.XLS|All files (*.*)|*.*"
         Else
             CDLOpen.Filter = "All files (*.*)|*.*"
         End If

@@ -145,10 +145,10 @@ Module SysCreateReportCodeFile
                 CurrentFileName = "NFP-Report-Codes-Tier4.xlsx"
             End If
 
-            If My.Computer.FileSystem.FileExists(ApplicationPath + "\" + CurrentFileName) Then 'Then copy this file
-                FileCopy(ApplicationPath + "\" + CurrentFileName, ReportCodePath + "\" + ReportCodeName)
+            If My.Computer.FileSystem.FileExists(ApplicationPath + IO.Path.DirectorySeparatorChar + CurrentFileName) Then 'Then copy this file
+                FileCopy(ApplicationPath + IO.Path.DirectorySeparatorChar + CurrentFileName, ReportCodePath + IO.Path.DirectorySeparatorChar + ReportCodeName)
             Else ' The diffault data file has not been loaded into application root directory 
-                sTxt = "The " + sX + "The Report Code file " + ApplicationPath + "\" + CurrentFileName + " does not exist." + vbCrLf
+                sTxt = "The " + sX + "The Report Code file " + ApplicationPath + IO.Path.DirectorySeparatorChar + CurrentFileName + " does not exist." + vbCrLf
                 sTxt += " " + vbCrLf
                 iMsgR = MsgBox(sTxt,, "File not found")
                 Exit Sub

@@ -115,12 +115,14 @@ Module RptFinancialPosition
         If Not AllCommonStuff.DatefromKeys Then
             DateRangeMth.ShowDialog()
             If AllCommonStuff.ExitOkay = False Then
+                DateRangeMth.Dispose()
                 Exit Sub
             Else
                 AllCommonStuff.sFromDate = DateRangeMth.FromDateX
                 AllCommonStuff.sToDate = DateRangeMth.ToDateX
                 AllCommonStuff.sStartFY = AllCommonStuff.StartFinancialYear
                 AllCommonStuff.sEndFY = AllCommonStuff.EndFinancialYear
+                DateRangeMth.Dispose()
             End If
         Else
             ' DateRange specifies a To and From Date - dates can be interchanged to suit

@@ -791,10 +791,9 @@ Module SysCreateMYOBMapFile
                 sTxt = sTxt & "  Do you wish to continue?"
                 N = MsgBox(sTxt, vbYesNo, "Missing Account")
 
-                ' ExitOkay stays False even when the user chooses to go on. MapFileHasBeenRead is
-                ' therefore set only when every account was found.
-                ExitOkay = False
-                If N = vbNo Then Exit For
+                ' ExitOkay goes False only when the user chooses to stop. Going on keeps it True,
+                ' so the report runs and leaves out the account, which has no codes.
+                If N = vbNo Then ExitOkay = False : Exit For
             End If
         Next AcSub
 

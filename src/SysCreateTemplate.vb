@@ -259,6 +259,7 @@ Module SysCreateTemplate
 
                     sTxt = "Our Entity is permitted by law to apply PBE SFR-A (NFP) Public Benefit Entity Simple Format Reporting. "
 
+                    XLWS.Cells(XLRow, DescrCol).Value = sTxt
                     XLWS.Range("B" & XLRow).WrapText = True
 
                     XLRow = XLRow + 1

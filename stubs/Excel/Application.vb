@@ -65,10 +65,9 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         Public Function Open(Filename As String) As Workbook
-            Dim xl As XLWorkbook
-            Using fs As New IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                xl = New XLWorkbook(fs)
-            End Using
+            ' Read whole into memory: ClosedXML reads parts of the package lazily, and a workbook
+            ' opened from a file is often saved back over that same file.
+            Dim xl As New XLWorkbook(New IO.MemoryStream(IO.File.ReadAllBytes(Filename)))
             Return Track(New Workbook(App, xl, Filename))
         End Function
 
@@ -140,8 +139,9 @@ Namespace Microsoft.Office.Interop.Excel
                 s.TabActive = (s Is ActiveSheet.WS)
                 s.TabSelected = s.TabActive
             Next
-            Using fs As New IO.FileStream(CStr(Filename), IO.FileMode.Create, IO.FileAccess.Write)
-                XL.SaveAs(fs)
+            Using ms As New IO.MemoryStream()
+                XL.SaveAs(ms)
+                IO.File.WriteAllBytes(CStr(Filename), ms.ToArray())
             End Using
             FullName = CStr(Filename)
         End Sub
