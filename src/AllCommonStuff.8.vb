@@ -96,6 +96,7 @@ Partial Module AllCommonStuff
         L = FstMthPd
         For I = 1 To N
             L = L + 1
+            If L > 12 Then L = L - 12
             If L = LastMonthInYear Then
                 If I < N Then TwoFinancialYears = True
             End If

@@ -145,6 +145,7 @@ Public Class DateRange
 
     Private Sub Cancel_Click(sender As Object, e As EventArgs) Handles Cancel.Click
         ExitOkay = False
+        OnlyToNeeded = 0
         Me.Close()
     End Sub
 End Class

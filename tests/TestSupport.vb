@@ -34,7 +34,10 @@ Public Class Dialogs
                 Shown.DialogResult = Answer
             ElseIf Handlers.ContainsKey(Shown.GetType().Name) Then
                 Answered.Add(Shown)
-                Handlers(Shown.GetType().Name)(Shown)
+                ' Answered after this tick, so that a dialog the answer opens is answered too
+                ' (the timer does not tick again while its handler runs).
+                Dim Handler = Handlers(Shown.GetType().Name)
+                Shown.BeginInvoke(New MethodInvoker(Sub() Handler(Shown)))
             End If
         Next
     End Sub

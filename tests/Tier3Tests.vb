@@ -1,0 +1,377 @@
+Imports System.Globalization
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports ClosedXML.Excel
+
+''' <summary>
+''' The Tier 3 statements run from the Reports > Tier Three menu on a sample company file, with a
+''' tier 3 map made by the program and the seed report code file, with a last year column. The
+''' expected figures are the sums of the sample file's transactions through the map codes.
+''' </summary>
+Public Class Tier3Tests
+
+    ''' <summary>Service Performance: the income of the year ending March 2026 and of the year before.</summary>
+    <Fact>
+    Public Sub ServicePerformanceWritesTheOutputsOfTheYear()
+        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        ReportServPerfPath = Folder : ReportServPerfName = "SSP.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu("MnuRprServPerf3_Click")
+            Assert.True(Boxes.Said("An Excel file has been created"))
+        End Using
+
+        Dim Rows = ReadStatement(Folder & "SSP.XLSX")
+        Assert.Equal({98093D, 104015D}, Rows("Outputs provided by the entity"))
+        Assert.Equal({98093D, 104015D}, Rows("Outputs for the Year"))
+    End Sub
+
+    ''' <summary>
+    ''' Financial Performance: revenue and expense lines by map code, their totals and the surplus
+    ''' (the totals are of the unrounded amounts).
+    ''' </summary>
+    <Fact>
+    Public Sub FinancialPerformanceWritesRevenueExpensesAndTheSurplus()
+        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        ReportFinPerfPath = Folder : ReportFinPerfName = "SFPER.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu("MnuRptFinPerf_Click")
+            Assert.True(Boxes.Said("An Excel file has been created"))
+        End Using
+
+        Dim Rows = ReadStatement(Folder & "SFPER.XLSX")
+        Assert.Equal({11931D, 11725D}, Rows("Donations, fundraising and other similar revenue"))
+        Assert.Equal({79540D, 85750D}, Rows("Revenue from providing goods or services"))
+        Assert.Equal({98093D, 104015D}, Rows("Total Revenue"))
+        Assert.Equal({50400D, 48000D}, Rows("Volunteer and employee related costs"))
+        Assert.Equal({88064.25D, 83453.25D}, Rows("Total Expenses"))
+        Assert.Equal({10028.75D, 20561.75D}, Rows("Surplus (Deficit) for the Year"))
+    End Sub
+
+    ''' <summary>
+    ''' Financial Position of a charity with no non-current liabilities, as at 31 March 2026 and a
+    ''' year before: the liabilities still close on Total Liabilities and Net Assets, and the
+    ''' accumulated funds total the net assets.
+    ''' </summary>
+    <Fact>
+    Public Sub FinancialPositionClosesOnNetAssetsWithoutNonCurrentLiabilities()
+        Dim Folder = SetUpTier3("Harbourside Animal Rescue", "rescue")
+        ReportFinPosnPath = Folder : ReportFinPosnName = "SFPOS.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu("MnuRptFinPos_Click")
+            Assert.True(Boxes.Said("An Excel file has been created"))
+        End Using
+
+        Dim Rows = ReadStatement(Folder & "SFPOS.XLSX")
+        Assert.Equal({66576D, 50199D}, Rows("Bank accounts and cash"))
+        Assert.Equal({83206D, 77699D}, Rows("Total Assets"))
+        Assert.Equal({9312D, 7828D}, Rows("Total Liabilities"))
+        Assert.Equal({73894D, 69871D}, Rows("Net Assets"))
+        Assert.Equal({73894D, 69871D}, Rows("Total Accumulated Funds"))
+    End Sub
+
+    ''' <summary>
+    ''' Cash Flow with its Details sheet: receipts and payments by map code from the cash journals,
+    ''' and the opening and closing cash of every bank and card the year's receipts and payments
+    ''' used, petty cash and the credit card included.
+    ''' </summary>
+    <Fact>
+    Public Sub CashFlowWritesTheYearAndItsDetails()
+        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        ReportCFLowPath = Folder : ReportCFLowName = "SCF.XLSX"
+        IncludeDetails = True
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu("MnuRptCashFlow_Click")
+            Assert.True(Boxes.Said("An Excel file has been created"))
+        End Using
+
+        Dim Rows = ReadStatement(Folder & "SCF.XLSX")
+        Assert.Equal({85294D, 81555D}, Rows("Receipts from providing goods or services"))
+        Assert.Equal({97020.65D, 93660D}, Rows("Cash Receipts from Operating Activities"))
+        Assert.Equal({81789.25D, 77870.75D}, Rows("Cash Expenses of Operating Activities"))
+        Assert.Equal({15031.4D, 11789.25D}, Rows("Net Increase (Decrease) in Cash"))
+        Assert.Equal({73199.25D, 60010D}, Rows("Opening Cash Balances"))
+        Assert.Equal({200D, 200D}, Rows("Petty Cash"))
+        Assert.Equal({-1481D, -1049D}, Rows("Business Visa Card"))
+        Using Book As New XLWorkbook(Folder & "SCF.XLSX")
+            Dim Details = Book.Worksheet("Details")
+            Assert.Contains(Details.RowsUsed(), Function(R) R.Cell("C").GetString() = "Total Donations, fundraising and other similar receipts" And R.Cell("F").GetString() = "11931")
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' With Preferences set to a Tier 3 template, the statement goes into the template's own sheet
+    ''' on the rows below its heading, and the other sheets stay as they were.
+    ''' </summary>
+    <Fact>
+    Public Sub AStatementGoesIntoItsTemplateSheetBelowTheHeading()
+        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        TemplateTier3Path = Folder : TemplateTier3Name = "TEMPLATE.XLSX"
+        Using Boxes As New Dialogs
+            Boxes.Handle("FilterCreateTemplate", Sub(F) Press(F, "CmdOkay"))
+            SysCreateTemplate.CreateTemplate()
+        End Using
+        ReportOutputType = "Template"
+        ReportFinPerfPath = Folder : ReportFinPerfName = "TEMPLATE.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 5)
+            ClickMenu("MnuRptFinPerf_Click")
+            Assert.True(Boxes.Said("An Excel file has been created"))
+        End Using
+
+        Using Book As New XLWorkbook(Folder & "TEMPLATE.XLSX")
+            Dim Sheet = Book.Worksheet("SFPER")
+            Dim Heading = Sheet.Column("B").CellsUsed().First(Function(C) C.GetString() = "FINANCIAL PERFORMANCE").Address.RowNumber
+            Assert.Equal("Description", Sheet.Cell(Heading + 1, "B").GetString())
+            Assert.Equal("For the Period 01 April 2025 to 30 September 2025", Sheet.Cell(Heading + 2, "B").GetString())
+            Dim Surplus = Sheet.RowsUsed().First(Function(R) R.Cell("B").GetString() = "Surplus (Deficit) for the Year")
+            Assert.Equal(45242D, Amount(Surplus.Cell("D")))
+            Assert.Equal(53878D, Amount(Surplus.Cell("E")))
+            Assert.Equal("CASH FLOWS", Book.Worksheet("SCF").Cell(Heading, "B").GetString())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The financial position lines are sorted by map code and grouped by its digits: 100s current
+    ''' assets, 200s non-current assets, 300s current liabilities, 400s non-current liabilities.
+    ''' Unregistered, the statement stops after ten codes with the program's notice.
+    ''' </summary>
+    <Fact>
+    Public Sub PositionLinesAreGroupedByCodeAndStopAtTheDemoLimit()
+        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        SetMapCodes(Folder & "MAP3.XLSX", "G", New Dictionary(Of String, String) From {
+            {"1-1110", "SFPOS100"}, {"1-1120", "SFPOS130"}, {"1-2110", "SFPOS200"}, {"1-2120", "SFPOS200"},
+            {"1-2210", "SFPOS210"}, {"1-2220", "SFPOS210"}, {"2-1400", "SFPOS320"}, {"2-2100", "SFPOS400"}})
+        ReportFinPosnPath = Folder : ReportFinPosnName = "SFPOS.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu("MnuRptFinPos_Click")
+        End Using
+
+        Using Book As New XLWorkbook(Folder & "SFPOS.XLSX")
+            Dim Lines = Book.Worksheet(1).RowsUsed().Select(Function(R) R.Cell("A").GetString() & " " & R.Cell("B").GetString() & " " & R.Cell("D").GetString()).ToList()
+            Dim Codes = Lines.Where(Function(L) L.StartsWith("SFPOS")).Select(Function(L) L.Substring(0, 8)).ToList()
+            Assert.Equal({"SFPOS100", "SFPOS120", "SFPOS130", "SFPOS190", "SFPOS200", "SFPOS210", "SFPOS310", "SFPOS320", "SFPOS390", "SFPOS400"}, Codes)
+            Assert.Contains(" Total Current Assets 93660", Lines)
+            Assert.Contains(" Total Non-Current Assets 17380", Lines)
+            Assert.Contains(" Total Current Liabilities 11189", Lines)
+            Assert.StartsWith("Printing ceased for unregistered version", Lines.Last(Function(L) L.Trim() <> ""))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The cash flow's sign rules for one month: a payment to a creditor counts as a payment, a GST
+    ''' refund banked through a payment journal as a receipt, so the net increase in cash is the
+    ''' change in the bank balances.
+    ''' </summary>
+    <Fact>
+    Public Sub CashFlowSignsMakeTheNetIncreaseTheChangeInCash()
+        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        ReportCFLowPath = Folder : ReportCFLowName = "SCF.XLSX"
+        IncludeDetails = False
+        Using Boxes = AnswerTheStatementsDialogs(1, 1)
+            ClickMenu("MnuRptCashFlow_Click")
+        End Using
+
+        Dim Rows = ReadStatement(Folder & "SCF.XLSX")
+        Assert.Equal({7925D, -750D}, Rows("Net GST"))
+        Assert.Equal({2645D, 2300D}, Rows("Payments to suppliers and employees"))
+        Assert.Equal({5279.87D, -3050D}, Rows("Net Increase (Decrease) in Cash"))
+        Assert.Equal({5279.87D, -3050D}, Rows("Net Change in Cash for the Period"))
+    End Sub
+
+    ''' <summary>
+    ''' The position asks for the end month only; after it, cancelled or not, the next statement's
+    ''' month dialog offers the start month again and the period starts where chosen.
+    ''' </summary>
+    <Fact>
+    Public Sub AfterThePositionTheNextStatementAsksForBothMonthsAgain()
+        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        ReportFinPosnPath = Folder : ReportFinPosnName = "SFPOS.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            Boxes.Handle("DateRangeMth", Sub(F) Press(F, "Cancel"))
+            ClickMenu("MnuRptFinPos_Click")
+        End Using
+
+        ReportServPerfPath = Folder : ReportServPerfName = "SSP.XLSX"
+        Dim FromShown As Boolean = False
+        Using Boxes = AnswerTheStatementsDialogs(6, 11)
+            Boxes.Handle("DateRangeMth", Sub(F)
+                                             FromShown = Find(F, "FromMth").Visible
+                                             CType(Find(F, "CmbFinYear"), ComboBox).SelectedIndex = 1
+                                             CType(Find(F, "FromMth"), ComboBox).SelectedIndex = 6
+                                             CType(Find(F, "ToMth"), ComboBox).SelectedIndex = 11
+                                             Press(F, "CmdOkay")
+                                         End Sub)
+            ClickMenu("MnuRprServPerf3_Click")
+        End Using
+        Assert.True(FromShown)
+        Using Book As New XLWorkbook(Folder & "SSP.XLSX")
+            Assert.Contains(Book.Worksheet(1).Column("B").CellsUsed(), Function(C) C.GetString() = "01/10/2025 to 31/03/2026")
+        End Using
+        Assert.Equal({11273D, 10985D}, ReadStatement(Folder & "SSP.XLSX")("Outputs for the Year"))
+    End Sub
+
+    ''' <summary>With tier 4 set in Preferences these statements refuse with the code's message and ask nothing.</summary>
+    <Theory>
+    <InlineData("MnuRptFinPerf_Click")>
+    <InlineData("MnuRptFinPos_Click")>
+    <InlineData("MnuRptCashFlow_Click")>
+    Public Sub TierFourRefusesTheTierThreeStatements(Handler As String)
+        SetUpTier3("Kowhai Community Trust", "kowhai")
+        TierLevel = 4
+        Dim Asked As Boolean = False
+        Using Boxes As New Dialogs
+            Boxes.Handle("FilterReportFile", Sub(F)
+                                                 Asked = True
+                                                 Press(F, "Command1")
+                                             End Sub)
+            Boxes.Handle("DateRangeMth", Sub(F)
+                                             Asked = True
+                                             Press(F, "Cancel")
+                                         End Sub)
+            ClickMenu(Handler)
+            Assert.True(Boxes.Said("Your current Tier Level = 4"))
+        End Using
+        Assert.False(Asked)
+    End Sub
+
+    ''' <summary>
+    ''' The checks on the way answer with the code's messages: an empty report file name keeps the
+    ''' file dialog open, a typed range across two financial years is refused, and an account whose
+    ''' map code is not in the report code file stops the statement.
+    ''' </summary>
+    <Fact>
+    Public Sub TheChecksOnTheWayAnswerWithTheCodesMessages()
+        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        ReportFinPerfPath = Folder : ReportFinPerfName = ""
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            Boxes.Handle("FilterReportFile", Sub(F) Later(F, Sub()
+                                                             Press(F, "Exit_Renamed")
+                                                             Assert.True(F.Visible)
+                                                             Press(F, "Command1")
+                                                         End Sub))
+            ClickMenu("MnuRptFinPerf_Click")
+            Assert.True(Boxes.Said("Please complete (or create) all three file names."))
+        End Using
+
+        ReportFinPerfName = "SFPER.XLSX"
+        DatefromKeys = True
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            Boxes.Handle("DateRange", Sub(F)
+                                          Find(F, "TxtFrom").Text = "01/01/2025"
+                                          Find(F, "TxtTo").Text = "30/06/2025"
+                                          Press(F, "CmdOkay")
+                                      End Sub)
+            ClickMenu("MnuRptFinPerf_Click")
+            Assert.True(Boxes.Said("Your date range must be within one financial year"))
+        End Using
+        DatefromKeys = False
+
+        SetMapCodes(Folder & "MAP3.XLSX", "F", New Dictionary(Of String, String) From {{"4-1100", "SFPER333"}})
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu("MnuRptFinPerf_Click")
+            Assert.True(Boxes.Said("The Map Code SFPER333 for Account 4-1100 can not be found in your Map file"))
+        End Using
+        Assert.False(File.Exists(Folder & "SFPER.XLSX"))
+    End Sub
+
+    ''' <summary>
+    ''' Connects to the company file, sets Preferences to tier 3 stand-alone with a last year
+    ''' column, makes the tier 3 map through Maintenance and names the seed report code file. Gives
+    ''' the output folder.
+    ''' </summary>
+    Private Function SetUpTier3(Company As String, Password As String) As String
+        Dim Folder = Path.Combine(Path.GetTempPath(), "Tier3Tests-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(Folder)
+        Using Boxes As New Dialogs
+            Assert.True(Connect(Company, Password))
+            TierLevel = 3
+            DataSourceFileType = "MYOB"
+            ReportOutputType = "StandAlone"
+            IncludeLastYear = True
+            IncludeJournals = 0
+            IncludeDetails = False
+            DatefromKeys = False
+            ShowMapCodes = True
+            LeaveExcelClosed = True
+            MapFileTier3Path = Folder : MapFileTier3Name = "MAP3.XLSX"
+            Boxes.Handle("FilterCreateMapFile", Sub(F) Press(F, "CmdOkay"))
+            SysCreateMYOBMapFile.CreateMapFile()
+        End Using
+        Assert.True(File.Exists(Folder & "MAP3.XLSX"))
+        ReportCodePath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+        ReportCodeName = "NFP-Report-Codes-Tier3.xlsx"
+        MapCodesHaveBeenRead = False
+        MapFileHasBeenRead = False
+        Return Folder
+    End Function
+
+    ''' <summary>
+    ''' Answers the statement's dialogs as a user would: the report files as set, an Excel file left
+    ''' closed, the months counted from April (0) of the year ending March 2026.
+    ''' </summary>
+    Private Function AnswerTheStatementsDialogs(FromMonth As Integer, ToMonth As Integer) As Dialogs
+        Dim Boxes As New Dialogs
+        Boxes.Handle("FilterReportFile", Sub(F) Later(F, Sub() Press(F, "Exit_Renamed")))
+        Boxes.Handle("PrintOptions", Sub(F)
+                                         CType(Find(F, "OptExcel"), RadioButton).Checked = True
+                                         CType(Find(F, "ChkLeaveClosed"), CheckBox).Checked = True
+                                         Press(F, "CmdOkay")
+                                     End Sub)
+        Boxes.Handle("DateRangeMth", Sub(F)
+                                         CType(Find(F, "CmbFinYear"), ComboBox).SelectedIndex = 1
+                                         CType(Find(F, "FromMth"), ComboBox).SelectedIndex = FromMonth
+                                         CType(Find(F, "ToMth"), ComboBox).SelectedIndex = ToMonth
+                                         Press(F, "CmdOkay")
+                                     End Sub)
+        Return Boxes
+    End Function
+
+    ''' <summary>Gives accounts of the map file other codes in one code column (E to H), as a user edits the map.</summary>
+    Private Shared Sub SetMapCodes(MapFile As String, Column As String, Codes As Dictionary(Of String, String))
+        Using Book As New XLWorkbook(MapFile)
+            For Each Row In Book.Worksheet(1).RowsUsed()
+                If Codes.ContainsKey(Row.Cell("A").GetString()) Then Row.Cell(Column).Value = Codes(Row.Cell("A").GetString())
+            Next
+            Book.Save()
+        End Using
+        MapFileHasBeenRead = False
+    End Sub
+
+    ''' <summary>The main form's handler of a menu item, as a click on it runs it.</summary>
+    Private Shared Sub ClickMenu(Handler As String)
+        GetType(Main_Form).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.Main_Form, {Nothing, EventArgs.Empty})
+    End Sub
+
+    Private Shared Function Find(F As Form, Name As String) As Control
+        Return F.Controls.Find(Name, True).First()
+    End Function
+
+    Private Shared Sub Press(F As Form, Name As String)
+        CType(Find(F, Name), Button).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Does it once the dialog watch has returned, so the dialogs and messages it opens in turn are
+    ''' answered too (the watch's timer does not tick while its own handler runs).
+    ''' </summary>
+    Private Shared Sub Later(F As Form, Action As Action)
+        F.BeginInvoke(Action)
+    End Sub
+
+    ''' <summary>The this year and last year amounts (columns D and E) by the description in column B.</summary>
+    Private Shared Function ReadStatement(FileName As String) As Dictionary(Of String, Decimal())
+        Dim Rows As New Dictionary(Of String, Decimal())
+        Using Book As New XLWorkbook(FileName)
+            For Each Row In Book.Worksheet(1).RowsUsed()
+                Dim Descr = Row.Cell("B").GetString()
+                If Descr <> "" And Not Row.Cell("D").IsEmpty() And Row.Cell("D").GetString() <> "This Year" Then Rows(Descr) = {Amount(Row.Cell("D")), Amount(Row.Cell("E"))}
+            Next
+        End Using
+        Return Rows
+    End Function
+
+    Private Shared Function Amount(Cell As IXLCell) As Decimal
+        If Cell.IsEmpty() Then Return 0D
+        If Cell.DataType = XLDataType.Number Then Return CDec(Cell.GetDouble())
+        Return Decimal.Parse(Cell.GetString(), CultureInfo.InvariantCulture)
+    End Function
+End Class
