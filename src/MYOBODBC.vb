@@ -70,7 +70,7 @@ Module MYOBODBC
             End If
         Loop
         AllCommonStuff.Okay = False
-        For AllCommonStuff.I = 1 To AllCommonStuff.NbrFiles
+        For AllCommonStuff.I = 1 To Math.Min(AllCommonStuff.NbrFiles, AllCommonStuff.MaxNbrfiles)
             If AryFileUID(AllCommonStuff.I) = AllCommonStuff.APIFileUID Then
                 AllCommonStuff.Okay = True
             End If

@@ -109,7 +109,6 @@ Module RptFinancialPosition
         End If
 
         AllCommonStuff.OnlyToNeeded = -1
-        AllCommonStuff.UseOnlyToDate = -1
 
         ' Routine for specifing a date range which can include NOW or FWD dates
 

@@ -6,9 +6,6 @@ Imports ClosedXML.Excel
 ''' files the program copies for Create a Report Code File.
 ''' </summary>
 Public Class MaintenanceTests
-    ''' <summary>The folder of the program, where the build puts the seed report code files.</summary>
-    Private Shared ReadOnly BesideTheProgram As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
-
     ''' <summary>
     ''' The map file gives each class of account its default codes for the tier (class, then SSP,
     ''' SFPER, SFPOS, SCF at tier 3 or SSP, SRP, SRC at tier 4), reopens as a workbook, is read back
@@ -39,7 +36,7 @@ Public Class MaintenanceTests
             LeaveExcelClosed = True
             MapFileTier3Path = Folder : MapFileTier3Name = "MAP.XLSX"
             MapFileTier4Path = Folder : MapFileTier4Name = "MAP.XLSX"
-            Boxes.Handle("FilterCreateMapFile", Sub(F) CType(F.Controls.Find("CmdOkay", True).First(), Button).PerformClick())
+            Boxes.Handle("FilterCreateMapFile", Sub(F) Press(F, "CmdOkay"))
             SysCreateMYOBMapFile.CreateMapFile()
             Assert.True(Boxes.Said("An Excel file has been created"))
         End Using

@@ -14,5 +14,6 @@ Public Class RegistrationTests
         Assert.Equal("Demo", RunMode)
         Assert.Equal("The key is not valid", Registration.LblValid.Text)
         Registration.Close()
+        MaxNbrfiles = 0
     End Sub
 End Class

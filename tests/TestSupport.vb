@@ -1,5 +1,7 @@
+Imports System.Globalization
 Imports System.Reflection
 Imports System.Windows.Forms
+Imports ClosedXML.Excel
 
 ''' <summary>
 ''' Answers the program's message boxes and dialogs while a test runs, as a user would, and keeps the
@@ -75,5 +77,97 @@ Friend Module Program
         Dim GotCompanyInfo As Boolean
         Forms.DataSource.MakeAPIConnection(GotCompanyInfo)
         Return GotCompanyInfo
+    End Function
+
+    ''' <summary>The folder of the program, where the build puts the seed report code files.</summary>
+    Public ReadOnly BesideTheProgram As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+
+    ''' <summary>
+    ''' Connects to the company file, sets Preferences to the tier, stand-alone, with a last year
+    ''' column, makes the tier's map through Maintenance and names the seed report code file. Gives
+    ''' the output folder.
+    ''' </summary>
+    Public Function SetUpTier(Tier As Short, Company As String, Password As String) As String
+        Dim Folder = Path.Combine(Path.GetTempPath(), "CharityReportsTests-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(Folder)
+        Using Boxes As New Dialogs
+            Assert.True(Connect(Company, Password))
+            TierLevel = Tier
+            DataSourceFileType = "MYOB"
+            ReportOutputType = "StandAlone"
+            IncludeLastYear = True
+            IncludeJournals = 0
+            IncludeDetails = False
+            DatefromKeys = False
+            ShowMapCodes = True
+            LeaveExcelClosed = True
+            If Tier = 3 Then
+                MapFileTier3Path = Folder : MapFileTier3Name = "MAP.XLSX"
+            Else
+                MapFileTier4Path = Folder : MapFileTier4Name = "MAP.XLSX"
+            End If
+            Boxes.Handle("FilterCreateMapFile", Sub(F) Press(F, "CmdOkay"))
+            SysCreateMYOBMapFile.CreateMapFile()
+        End Using
+        Assert.True(File.Exists(Folder & "MAP.XLSX"))
+        ReportCodePath = BesideTheProgram
+        ReportCodeName = "NFP-Report-Codes-Tier" & Tier & ".xlsx"
+        MapCodesHaveBeenRead = False
+        MapFileHasBeenRead = False
+        Return Folder
+    End Function
+
+    ''' <summary>
+    ''' Answers a statement's dialogs as a user would: the report files as set, an Excel file left
+    ''' closed, the months counted from April (0) of the year ending March 2026.
+    ''' </summary>
+    Public Function AnswerTheStatementsDialogs(FromMonth As Integer, ToMonth As Integer) As Dialogs
+        Dim Boxes As New Dialogs
+        Boxes.Handle("FilterReportFile", Sub(F) Press(F, "Exit_Renamed"))
+        Boxes.Handle("PrintOptions", Sub(F)
+                                         CType(Find(F, "OptExcel"), RadioButton).Checked = True
+                                         CType(Find(F, "ChkLeaveClosed"), CheckBox).Checked = True
+                                         Press(F, "CmdOkay")
+                                     End Sub)
+        Boxes.Handle("DateRangeMth", Sub(F)
+                                         CType(Find(F, "CmbFinYear"), ComboBox).SelectedIndex = 1
+                                         CType(Find(F, "FromMth"), ComboBox).SelectedIndex = FromMonth
+                                         CType(Find(F, "ToMth"), ComboBox).SelectedIndex = ToMonth
+                                         Press(F, "CmdOkay")
+                                     End Sub)
+        Return Boxes
+    End Function
+
+    ''' <summary>The main form's handler of a menu item, as a click on it runs it.</summary>
+    Public Sub ClickMenu(Handler As String)
+        GetType(Main_Form).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).Invoke(Forms.Main_Form, {Nothing, EventArgs.Empty})
+    End Sub
+
+    Public Function Find(F As Form, Name As String) As Control
+        Return F.Controls.Find(Name, True).First()
+    End Function
+
+    Public Sub Press(F As Form, Name As String)
+        CType(Find(F, Name), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The this year and last year amounts (columns D and E) by the description in column B.</summary>
+    Public Function ReadStatement(FileName As String) As Dictionary(Of String, Decimal())
+        Dim Rows As New Dictionary(Of String, Decimal())
+        Using Book As New XLWorkbook(FileName)
+            For Each Row In Book.Worksheet(1).RowsUsed()
+                Dim ThisYear = Row.Cell("D")
+                If ThisYear.DataType = XLDataType.Number Or Decimal.TryParse(ThisYear.GetString(), NumberStyles.Number, CultureInfo.InvariantCulture, Nothing) Then
+                    Rows(Row.Cell("B").GetString()) = {Amount(ThisYear), Amount(Row.Cell("E"))}
+                End If
+            Next
+        End Using
+        Return Rows
+    End Function
+
+    Public Function Amount(Cell As IXLCell) As Decimal
+        If Cell.IsEmpty() Then Return 0D
+        If Cell.DataType = XLDataType.Number Then Return CDec(Cell.GetDouble())
+        Return Decimal.Parse(Cell.GetString(), NumberStyles.Number, CultureInfo.InvariantCulture)
     End Function
 End Module

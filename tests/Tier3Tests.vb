@@ -13,7 +13,7 @@ Public Class Tier3Tests
     ''' <summary>Service Performance: the income of the year ending March 2026 and of the year before.</summary>
     <Fact>
     Public Sub ServicePerformanceWritesTheOutputsOfTheYear()
-        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportServPerfPath = Folder : ReportServPerfName = "SSP.XLSX"
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
             ClickMenu("MnuRprServPerf3_Click")
@@ -31,7 +31,7 @@ Public Class Tier3Tests
     ''' </summary>
     <Fact>
     Public Sub FinancialPerformanceWritesRevenueExpensesAndTheSurplus()
-        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportFinPerfPath = Folder : ReportFinPerfName = "SFPER.XLSX"
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
             ClickMenu("MnuRptFinPerf_Click")
@@ -54,7 +54,7 @@ Public Class Tier3Tests
     ''' </summary>
     <Fact>
     Public Sub FinancialPositionClosesOnNetAssetsWithoutNonCurrentLiabilities()
-        Dim Folder = SetUpTier3("Harbourside Animal Rescue", "rescue")
+        Dim Folder = SetUpTier(3, "Harbourside Animal Rescue", "rescue")
         ReportFinPosnPath = Folder : ReportFinPosnName = "SFPOS.XLSX"
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
             ClickMenu("MnuRptFinPos_Click")
@@ -76,7 +76,7 @@ Public Class Tier3Tests
     ''' </summary>
     <Fact>
     Public Sub CashFlowWritesTheYearAndItsDetails()
-        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportCFLowPath = Folder : ReportCFLowName = "SCF.XLSX"
         IncludeDetails = True
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
@@ -104,7 +104,7 @@ Public Class Tier3Tests
     ''' </summary>
     <Fact>
     Public Sub AStatementGoesIntoItsTemplateSheetBelowTheHeading()
-        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         TemplateTier3Path = Folder : TemplateTier3Name = "TEMPLATE.XLSX"
         Using Boxes As New Dialogs
             Boxes.Handle("FilterCreateTemplate", Sub(F) Press(F, "CmdOkay"))
@@ -136,8 +136,8 @@ Public Class Tier3Tests
     ''' </summary>
     <Fact>
     Public Sub PositionLinesAreGroupedByCodeAndStopAtTheDemoLimit()
-        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
-        SetMapCodes(Folder & "MAP3.XLSX", "G", New Dictionary(Of String, String) From {
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
+        SetMapCodes(Folder & "MAP.XLSX", "G", New Dictionary(Of String, String) From {
             {"1-1110", "SFPOS100"}, {"1-1120", "SFPOS130"}, {"1-2110", "SFPOS200"}, {"1-2120", "SFPOS200"},
             {"1-2210", "SFPOS210"}, {"1-2220", "SFPOS210"}, {"2-1400", "SFPOS320"}, {"2-2100", "SFPOS400"}})
         ReportFinPosnPath = Folder : ReportFinPosnName = "SFPOS.XLSX"
@@ -163,7 +163,7 @@ Public Class Tier3Tests
     ''' </summary>
     <Fact>
     Public Sub CashFlowSignsMakeTheNetIncreaseTheChangeInCash()
-        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportCFLowPath = Folder : ReportCFLowName = "SCF.XLSX"
         IncludeDetails = False
         Using Boxes = AnswerTheStatementsDialogs(1, 1)
@@ -183,7 +183,7 @@ Public Class Tier3Tests
     ''' </summary>
     <Fact>
     Public Sub AfterThePositionTheNextStatementAsksForBothMonthsAgain()
-        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportFinPosnPath = Folder : ReportFinPosnName = "SFPOS.XLSX"
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
             Boxes.Handle("DateRangeMth", Sub(F) Press(F, "Cancel"))
@@ -215,7 +215,7 @@ Public Class Tier3Tests
     <InlineData("MnuRptFinPos_Click")>
     <InlineData("MnuRptCashFlow_Click")>
     Public Sub TierFourRefusesTheTierThreeStatements(Handler As String)
-        SetUpTier3("Kowhai Community Trust", "kowhai")
+        SetUpTier(3, "Kowhai Community Trust", "kowhai")
         TierLevel = 4
         Dim Asked As Boolean = False
         Using Boxes As New Dialogs
@@ -240,14 +240,14 @@ Public Class Tier3Tests
     ''' </summary>
     <Fact>
     Public Sub TheChecksOnTheWayAnswerWithTheCodesMessages()
-        Dim Folder = SetUpTier3("Kowhai Community Trust", "kowhai")
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportFinPerfPath = Folder : ReportFinPerfName = ""
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            Boxes.Handle("FilterReportFile", Sub(F) Later(F, Sub()
-                                                             Press(F, "Exit_Renamed")
-                                                             Assert.True(F.Visible)
-                                                             Press(F, "Command1")
-                                                         End Sub))
+            Boxes.Handle("FilterReportFile", Sub(F)
+                                                 Press(F, "Exit_Renamed")
+                                                 Assert.True(F.Visible)
+                                                 Press(F, "Command1")
+                                             End Sub)
             ClickMenu("MnuRptFinPerf_Click")
             Assert.True(Boxes.Said("Please complete (or create) all three file names."))
         End Using
@@ -265,65 +265,13 @@ Public Class Tier3Tests
         End Using
         DatefromKeys = False
 
-        SetMapCodes(Folder & "MAP3.XLSX", "F", New Dictionary(Of String, String) From {{"4-1100", "SFPER333"}})
+        SetMapCodes(Folder & "MAP.XLSX", "F", New Dictionary(Of String, String) From {{"4-1100", "SFPER333"}})
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
             ClickMenu("MnuRptFinPerf_Click")
             Assert.True(Boxes.Said("The Map Code SFPER333 for Account 4-1100 can not be found in your Map file"))
         End Using
         Assert.False(File.Exists(Folder & "SFPER.XLSX"))
     End Sub
-
-    ''' <summary>
-    ''' Connects to the company file, sets Preferences to tier 3 stand-alone with a last year
-    ''' column, makes the tier 3 map through Maintenance and names the seed report code file. Gives
-    ''' the output folder.
-    ''' </summary>
-    Private Function SetUpTier3(Company As String, Password As String) As String
-        Dim Folder = Path.Combine(Path.GetTempPath(), "Tier3Tests-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-        Directory.CreateDirectory(Folder)
-        Using Boxes As New Dialogs
-            Assert.True(Connect(Company, Password))
-            TierLevel = 3
-            DataSourceFileType = "MYOB"
-            ReportOutputType = "StandAlone"
-            IncludeLastYear = True
-            IncludeJournals = 0
-            IncludeDetails = False
-            DatefromKeys = False
-            ShowMapCodes = True
-            LeaveExcelClosed = True
-            MapFileTier3Path = Folder : MapFileTier3Name = "MAP3.XLSX"
-            Boxes.Handle("FilterCreateMapFile", Sub(F) Press(F, "CmdOkay"))
-            SysCreateMYOBMapFile.CreateMapFile()
-        End Using
-        Assert.True(File.Exists(Folder & "MAP3.XLSX"))
-        ReportCodePath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
-        ReportCodeName = "NFP-Report-Codes-Tier3.xlsx"
-        MapCodesHaveBeenRead = False
-        MapFileHasBeenRead = False
-        Return Folder
-    End Function
-
-    ''' <summary>
-    ''' Answers the statement's dialogs as a user would: the report files as set, an Excel file left
-    ''' closed, the months counted from April (0) of the year ending March 2026.
-    ''' </summary>
-    Private Function AnswerTheStatementsDialogs(FromMonth As Integer, ToMonth As Integer) As Dialogs
-        Dim Boxes As New Dialogs
-        Boxes.Handle("FilterReportFile", Sub(F) Later(F, Sub() Press(F, "Exit_Renamed")))
-        Boxes.Handle("PrintOptions", Sub(F)
-                                         CType(Find(F, "OptExcel"), RadioButton).Checked = True
-                                         CType(Find(F, "ChkLeaveClosed"), CheckBox).Checked = True
-                                         Press(F, "CmdOkay")
-                                     End Sub)
-        Boxes.Handle("DateRangeMth", Sub(F)
-                                         CType(Find(F, "CmbFinYear"), ComboBox).SelectedIndex = 1
-                                         CType(Find(F, "FromMth"), ComboBox).SelectedIndex = FromMonth
-                                         CType(Find(F, "ToMth"), ComboBox).SelectedIndex = ToMonth
-                                         Press(F, "CmdOkay")
-                                     End Sub)
-        Return Boxes
-    End Function
 
     ''' <summary>Gives accounts of the map file other codes in one code column (E to H), as a user edits the map.</summary>
     Private Shared Sub SetMapCodes(MapFile As String, Column As String, Codes As Dictionary(Of String, String))
@@ -336,42 +284,4 @@ Public Class Tier3Tests
         MapFileHasBeenRead = False
     End Sub
 
-    ''' <summary>The main form's handler of a menu item, as a click on it runs it.</summary>
-    Private Shared Sub ClickMenu(Handler As String)
-        GetType(Main_Form).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.Main_Form, {Nothing, EventArgs.Empty})
-    End Sub
-
-    Private Shared Function Find(F As Form, Name As String) As Control
-        Return F.Controls.Find(Name, True).First()
-    End Function
-
-    Private Shared Sub Press(F As Form, Name As String)
-        CType(Find(F, Name), Button).PerformClick()
-    End Sub
-
-    ''' <summary>
-    ''' Does it once the dialog watch has returned, so the dialogs and messages it opens in turn are
-    ''' answered too (the watch's timer does not tick while its own handler runs).
-    ''' </summary>
-    Private Shared Sub Later(F As Form, Action As Action)
-        F.BeginInvoke(Action)
-    End Sub
-
-    ''' <summary>The this year and last year amounts (columns D and E) by the description in column B.</summary>
-    Private Shared Function ReadStatement(FileName As String) As Dictionary(Of String, Decimal())
-        Dim Rows As New Dictionary(Of String, Decimal())
-        Using Book As New XLWorkbook(FileName)
-            For Each Row In Book.Worksheet(1).RowsUsed()
-                Dim Descr = Row.Cell("B").GetString()
-                If Descr <> "" And Not Row.Cell("D").IsEmpty() And Row.Cell("D").GetString() <> "This Year" Then Rows(Descr) = {Amount(Row.Cell("D")), Amount(Row.Cell("E"))}
-            Next
-        End Using
-        Return Rows
-    End Function
-
-    Private Shared Function Amount(Cell As IXLCell) As Decimal
-        If Cell.IsEmpty() Then Return 0D
-        If Cell.DataType = XLDataType.Number Then Return CDec(Cell.GetDouble())
-        Return Decimal.Parse(Cell.GetString(), CultureInfo.InvariantCulture)
-    End Function
 End Class

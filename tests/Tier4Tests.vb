@@ -17,10 +17,10 @@ Public Class Tier4Tests
     ''' </summary>
     <Fact>
     Public Sub ReceiptsAndPaymentsWritesTheYearOfTheSampleFile()
-        Dim Folder = SetUpTier4()
+        Dim Folder = SetUpTier(4, "Kowhai Community Trust", "kowhai")
         BalSheetAcCode = Nothing : BalSheetBalanceThisYear = Nothing : BalSheetBalanceLastYear = Nothing
         ReportRecPayPath = Folder : ReportRecPayName = "RP.XLSX"
-        Using Boxes = AnswerTheStatementsDialogs()
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
             ClickMenu("MnuRptRecPay_Click")
             Assert.True(Boxes.Said("An Excel file has been created"))
         End Using
@@ -41,10 +41,10 @@ Public Class Tier4Tests
     ''' </summary>
     <Fact>
     Public Sub ResourcesAndCommitmentsWritesBothYearsOfTheSampleFile()
-        Dim Folder = SetUpTier4()
+        Dim Folder = SetUpTier(4, "Kowhai Community Trust", "kowhai")
         ReportAmountLastYear = {0D, 999D, 999D, 999D, 999D, 999D}
         ReportResComPath = Folder : ReportResComName = "RC.XLSX"
-        Using Boxes = AnswerTheStatementsDialogs()
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
             ClickMenu("MnuRptResCom_Click")
             Assert.True(Boxes.Said("An Excel file has been created"))
         End Using
@@ -70,7 +70,7 @@ Public Class Tier4Tests
     <InlineData("MnuRptRecPay_Click")>
     <InlineData("MnuRptResCom_Click")>
     Public Sub TierThreeRefusesTheTierFourStatements(Handler As String)
-        SetUpTier4()
+        SetUpTier(4, "Kowhai Community Trust", "kowhai")
         TierLevel = 3
         Dim Asked As Boolean = False
         Using Boxes As New Dialogs
@@ -89,7 +89,7 @@ Public Class Tier4Tests
     ''' </summary>
     <Fact>
     Public Sub ARefusedBalanceSheetIsShownAndStopsTheStatement()
-        SetUpTier4()
+        SetUpTier(4, "Kowhai Community Trust", "kowhai")
         ReadAccountsByID(AcCode, AcName, AcType, AcSubType, AcLevel, TotAcSub, MaxAcSub)
         ReDim BalSheetAcCode(TotAcSub), BalSheetBalanceThisYear(TotAcSub), BalSheetBalanceLastYear(TotAcSub)
         sBalanceDate = "2023-02-29"
@@ -101,89 +101,4 @@ Public Class Tier4Tests
         Assert.False(ExitOkay)
     End Sub
 
-    ''' <summary>
-    ''' Connects to Kowhai, sets Preferences to tier 4 stand-alone with a last year column, makes the
-    ''' tier 4 map through Maintenance and names the seed report code file. Gives the output folder.
-    ''' </summary>
-    Private Function SetUpTier4() As String
-        Dim Folder = Path.Combine(Path.GetTempPath(), "Tier4Tests-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-        Directory.CreateDirectory(Folder)
-        Using Boxes As New Dialogs
-            Assert.True(Connect("Kowhai Community Trust", "kowhai"))
-            TierLevel = 4
-            DataSourceFileType = "MYOB"
-            ReportOutputType = "StandAlone"
-            IncludeLastYear = True
-            IncludeJournals = 0
-            DatefromKeys = False
-            ShowMapCodes = True
-            LeaveExcelClosed = True
-            MapFileTier4Path = Folder : MapFileTier4Name = "MAP4.XLSX"
-            Boxes.Handle("FilterCreateMapFile", Sub(F) Press(F, "CmdOkay"))
-            SysCreateMYOBMapFile.CreateMapFile()
-        End Using
-        Assert.True(File.Exists(Folder & "MAP4.XLSX"))
-        ReportCodePath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
-        ReportCodeName = "NFP-Report-Codes-Tier4.xlsx"
-        MapCodesHaveBeenRead = False
-        MapFileHasBeenRead = False
-        Return Folder
-    End Function
-
-    ''' <summary>
-    ''' Answers the statement's dialogs as a user would: the report files as set, an Excel file left
-    ''' closed, April to March of the year ending March 2026.
-    ''' </summary>
-    Private Function AnswerTheStatementsDialogs() As Dialogs
-        Dim Boxes As New Dialogs
-        Boxes.Handle("FilterReportFile", Sub(F) Press(F, "Exit_Renamed"))
-        Boxes.Handle("PrintOptions", Sub(F)
-                                         CType(Find(F, "OptExcel"), RadioButton).Checked = True
-                                         CType(Find(F, "ChkLeaveClosed"), CheckBox).Checked = True
-                                         Press(F, "CmdOkay")
-                                     End Sub)
-        Boxes.Handle("DateRangeMth", Sub(F)
-                                         CType(Find(F, "FromMth"), ComboBox).SelectedIndex = 0
-                                         CType(Find(F, "ToMth"), ComboBox).SelectedIndex = 11
-                                         CType(Find(F, "CmbFinYear"), ComboBox).SelectedIndex = 1
-                                         Press(F, "CmdOkay")
-                                     End Sub)
-        Return Boxes
-    End Function
-
-    ''' <summary>The main form's handler of a menu item, as a click on it runs it.</summary>
-    Private Shared Sub ClickMenu(Handler As String)
-        GetType(Main_Form).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.Main_Form, {Nothing, EventArgs.Empty})
-    End Sub
-
-    Private Shared Function Find(F As Form, Name As String) As Control
-        Return F.Controls.Find(Name, True).First()
-    End Function
-
-    ''' <summary>
-    ''' Clicks a button of a dialog once the watch's tick is over, so that a dialog the click opens is
-    ''' answered too (the timer does not tick again while its handler runs).
-    ''' </summary>
-    Private Shared Sub Press(F As Form, Name As String)
-        F.BeginInvoke(New MethodInvoker(Sub() CType(Find(F, Name), Button).PerformClick()))
-    End Sub
-
-    ''' <summary>The this year and last year amounts (columns D and E) by the description in column B.</summary>
-    Private Shared Function ReadStatement(FileName As String) As Dictionary(Of String, Decimal())
-        Dim Rows As New Dictionary(Of String, Decimal())
-        Using Book As New XLWorkbook(FileName)
-            For Each Row In Book.Worksheet(1).RowsUsed()
-                Dim ThisYear As Decimal
-                If Decimal.TryParse(Row.Cell("D").GetString(), NumberStyles.Number, CultureInfo.InvariantCulture, ThisYear) Then
-                    Rows(Row.Cell("B").GetString()) = {ThisYear, Amount(Row.Cell("E"))}
-                End If
-            Next
-        End Using
-        Return Rows
-    End Function
-
-    Private Shared Function Amount(Cell As IXLCell) As Decimal
-        If Cell.IsEmpty() Then Return 0D
-        Return Decimal.Parse(Cell.GetString(), NumberStyles.Number, CultureInfo.InvariantCulture)
-    End Function
 End Class
