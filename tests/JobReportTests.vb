@@ -9,7 +9,7 @@ Imports ClosedXML.Excel
 Public Class JobReportTests
     Implements IDisposable
 
-    Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "CharityReportsTests")
+    Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "JobReportTests")
     Private ReadOnly Output As String = Path.Combine(Folder, "Report" & Guid.NewGuid().ToString("N") & ".XLSX")
     Private Boxes As Dialogs
 
