@@ -159,6 +159,7 @@ Partial Module ReportJBPLM
 
         Consolidate = 0
         CombineSubCodes = 0
+        UseLoading = False
         JobsFound = 0
         LastAcParentCode = ""
         LastParentID = 0
@@ -1139,6 +1140,7 @@ FinishPrinting:
                 PrtCancelled = True
                 Exit Do
             End If
+            Okay = True
 
 SkipPrt:
 

@@ -22,6 +22,9 @@ Public Class JobReportTests
         Assert.True(Connect("Kowhai Community Trust", "kowhai"))
         DatefromKeys = 0
         Directory.CreateDirectory(Folder)
+        ' Mono's save dialog, opened on a folder of pictures, can lock up if Save is clicked while it
+        ' is still making their thumbnails; so it opens on the test's own folder.
+        Forms.OneReport.CDLSave.InitialDirectory = Folder
         Boxes.Handle("PrintOptions", Sub(f) DirectCast(f, PrintOptions).CmdOkay.PerformClick())
         Boxes.Handle("DialogForm", Sub(f)
                                        Dim Controls = Descendants(f)
@@ -220,6 +223,27 @@ Public Class JobReportTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AMonthlyReportAtAHigherLevelKeepsEveryAccountInItsTotals()
+        Using Start()
+            Months(0, 2) : Options("FilterJBPLM", "", Level:=2) : Tick("120")
+            Dim Sheet = Run(Forms.Main_Form.MnuJobPLM).Worksheet(1)
+            Assert.DoesNotContain(Sheet.RowsUsed(), Function(R) R.Cell("B").GetString().Contains("Government Grants"))
+            Assert.Equal({31500D, 1500D, 0D, 33000D}, Figures(Sheet, "Total Income", "C", "D", "E", "F"))
+            Assert.Equal({31500D, 1500D, -7350D, 25650D}, Figures(Sheet, "Surplus/Deficit", "C", "D", "E", "F"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMonthlyReportAfterALoadedPeriodReportIsNotLoaded()
+        Using Start()
+            Months(2, 2) : Options("FilterJBPLS", "ChkLoading") : Tick("120")
+            Run(Forms.Main_Form.MnuJobPL)
+            Options("FilterJBPLM", "")
+            Assert.Equal({4200D, 4200D}, Figures(Run(Forms.Main_Form.MnuJobPLM).Worksheet(1), "Salaries & Wages", "C", "D"))
+        End Using
+    End Sub
+
     ''' <summary>Answers the month range dialog: months counted from April, in the year ending March 2026 unless told.</summary>
     Private Sub Months(FromMonth As Integer, ToMonth As Integer, Optional YearEnding As Integer = 2026)
         Boxes.Handle("DateRangeMth", Sub(f)
@@ -246,13 +270,13 @@ Public Class JobReportTests
     ''' sub-totals stay ticked unless NoSubTotals is named; level 4. OK opens the print options in
     ''' turn, so it is clicked once this answer has returned.
     ''' </summary>
-    Private Sub Options(Filter As String, Ticked As String)
+    Private Sub Options(Filter As String, Ticked As String, Optional Level As Integer = 4)
         Dim Names = Ticked.Split(" "c)
         Boxes.Handle(Filter, Sub(f)
                                  For Each Box In Descendants(f).OfType(Of CheckBox)
                                      Box.Checked = Names.Contains(Box.Name) Or (Box.Name = "ChkSubTot" And Not Names.Contains("NoSubTotals"))
                                  Next
-                                 Descendants(f).OfType(Of ComboBox).Single().SelectedIndex = 3
+                                 Descendants(f).OfType(Of ComboBox).Single().SelectedIndex = Level - 1
                                  Dim OK = Descendants(f).OfType(Of Button).Single(Function(B) B.Name = "Exit_Renamed")
                                  f.BeginInvoke(New Action(AddressOf OK.PerformClick))
                              End Sub)
