@@ -759,11 +759,11 @@ Module CommonRoutines
 
             sCrtAcCode = xData.Account.DisplayID.ToString
 
-            ' AmountPaid is stored once for each line of the payment.
+            ' Each line stores the amount it applies to its bill, so the lines add up to the payment.
             For LineNbr = 0 To xData.Lines.Count - 1
 
-                If xData.AmountPaid = 0 Then Continue For
-                AmtV = xData.AmountPaid
+                If xData.Lines.ElementAtOrDefault(LineNbr).AmountApplied = 0 Then Continue For
+                AmtV = xData.Lines.ElementAtOrDefault(LineNbr).AmountApplied
 
                 TotPaySub += 1
                 If TotPaySub > MaxPaySub Then
@@ -808,8 +808,9 @@ Module CommonRoutines
         Do
             Try
                 PageSkipV += 100
+                ' Skip paging needs a fixed order between requests; UID settles journals of the same date.
                 sX = "?$filter=DateOccurred ge datetime'" & sODBCFromDate & "' and DateOccurred lt datetime'" & sAPIToDatePlusOne & "'" &
-                     "&$top=" & PageTopV & "&$skip=" & PageSkipV
+                     "&$orderby=DateOccurred,UID&$top=" & PageTopV & "&$skip=" & PageSkipV
                 JnlTrnCollection = JnlService.GetRange(APIDataFile, sX, APICredentials)
                 If JnlTrnCollection.Items.Count = 0 Then Exit Do
                 For Each JnlTrn In JnlTrnCollection.Items

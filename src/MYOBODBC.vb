@@ -302,7 +302,7 @@ Module MYOBODBC
         End If
 
         If AllCommonStuff.UserCountry = "NZ" Then AllCommonStuff.GSTName = "GST"
-        If AllCommonStuff.UserCountry = "AUS" Then AllCommonStuff.GSTName = "GST"
+        If AllCommonStuff.UserCountry = "AU" Then AllCommonStuff.GSTName = "GST"
         If AllCommonStuff.UserCountry = "HK" Then AllCommonStuff.GSTName = "TAX"
         If AllCommonStuff.UserCountry = "MY" Then AllCommonStuff.GSTName = "TAX"
         If AllCommonStuff.UserCountry = "SG" Then AllCommonStuff.GSTName = "GST"
@@ -421,7 +421,7 @@ Module MYOBODBC
                     If InStr(AllCommonStuff.sX, "SalesAccountDiscounts") > 0 Then CompanyInfo.LinkedReceivablesDiscountsAcCode = LinkedAccount.Account.DisplayID
                     If InStr(AllCommonStuff.sX, "SalesAccountFreight") > 0 Then CompanyInfo.LinkedReceivablesFreightAcCode = LinkedAccount.Account.DisplayID
                     If InStr(AllCommonStuff.sX, "SupplierDeposits") > 0 Then CompanyInfo.LinkedPayablesDepositsAcCode = LinkedAccount.Account.DisplayID
-                    If InStr(AllCommonStuff.sX, "Discounts") > 0 Then CompanyInfo.LinkedPayablesDiscountsAcCode = LinkedAccount.Account.DisplayID
+                    If InStr(AllCommonStuff.sX, "PurchaseAccountDiscounts") > 0 Then CompanyInfo.LinkedPayablesDiscountsAcCode = LinkedAccount.Account.DisplayID
                     If InStr(AllCommonStuff.sX, "Current") > 0 Then CompanyInfo.LinkedCurrentEarningsAcCode = LinkedAccount.Account.DisplayID
                     If InStr(AllCommonStuff.sX, "Retained") > 0 Then CompanyInfo.LinkedRetainedEarningsAcCode = LinkedAccount.Account.DisplayID
                 Catch ex As Exception
