@@ -159,11 +159,21 @@ Module CommonRoutines
 
         Dim CatgyCollection As PagedCollection(Of Category) = Nothing
         Dim CatgyService As New CategoryService(APIConfig, Nothing, APITokens)
+        Dim xList As New Collection
         Dim xData As New Category
 
         Try
             sX = "?$orderby=DisplayID"
             CatgyCollection = CatgyService.GetRange(APIDataFile, sX, APICredentials)
+            For Each xData In CatgyCollection.Items
+                xList.Add(xData)
+            Next
+            Do Until CatgyCollection.NextPageLink Is Nothing
+                CatgyCollection = CatgyService.GetRange(APIDataFile, CatgyCollection.NextPageLink.Query, APICredentials)
+                For Each xData In CatgyCollection.Items
+                    xList.Add(xData)
+                Next
+            Loop
         Catch ex As Exception
             sX = "No Jobs found"
             iMsgR = MsgBox(sX, vbOKOnly)
@@ -171,8 +181,8 @@ Module CommonRoutines
             Exit Sub
         End Try
 
-        ' Ascending order comes from the $orderby on DisplayID in the request above.
-        For Each xData In CatgyCollection.Items
+        ' Ascending order comes from the $orderby on DisplayID in the requests above.
+        For Each xData In xList
             '*** Entries must be added in Ascending Code sequence ... ***
 
             TotCatgySub += 1
@@ -195,8 +205,8 @@ Module CommonRoutines
     End Sub
     ''' <summary>
     ''' For each of the three values a new item list entry is added only when no entry of type "I"
-    ''' has the same text. The list number is not part of the match, so the same text in two lists
-    ''' is stored once, under the first list number. Empty values are skipped.
+    ''' has the same list number and text, so the same text in two lists is stored once for each
+    ''' list. Empty values are skipped.
     ''' </summary>
     Public Sub UpdateItemCustomlists(ByRef sX1 As String, ByVal sX2 As String, ByVal sX3 As String, ByVal sXA1 As String, ByVal sXA2 As String, ByVal sXA3 As String)
 
@@ -209,7 +219,7 @@ Module CommonRoutines
             If sX <> "" Then
                 N = 0
                 For J = 1 To TotListSub
-                    If CustomListType(J) = "I" And CustomListText(J) = sX Then N = J : Exit For
+                    If CustomListType(J) = "I" And CustomListNbr(J) = I And CustomListText(J) = sX Then N = J : Exit For
                 Next
 
                 If N = 0 Then

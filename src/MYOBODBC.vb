@@ -145,9 +145,11 @@ Module MYOBODBC
             AllCommonStuff.N = CInt(AccountingPropertiesPage.Count.Value)
         Catch Ex As Exception
             If Ex.InnerException IsNot Nothing AndAlso Ex.InnerException.Message.Contains("501") Then
-                AllCommonStuff.sX = AllCommonStuff.sX & "This file version is not compatible with your computer's version of MYOB." & vbNewLine
-            Else
+                AllCommonStuff.sX = "This file version is not compatible with your computer's version of MYOB." & vbNewLine
+            ElseIf Ex.InnerException IsNot Nothing AndAlso Ex.InnerException.Message.Contains("401") Then
                 AllCommonStuff.sX = "Invalid Username or Password. Please try again."
+            Else
+                AllCommonStuff.sX = "Unable to read the company file." & vbNewLine & Ex.Message
             End If
             AllCommonStuff.iMsgR = MsgBox(AllCommonStuff.sX, , "MYOB Connection")
             AllCommonStuff.Okay = False
@@ -220,7 +222,10 @@ Module MYOBODBC
 
 
         Catch Ex As Exception
-            AllCommonStuff.sX = AllCommonStuff.sTxt
+            AllCommonStuff.sX = "Unable to read the list of company files." & vbNewLine & Ex.Message
+            AllCommonStuff.iMsgR = MsgBox(AllCommonStuff.sX, , "MYOB Connection")
+            AllCommonStuff.Okay = False
+            Return
         End Try
 
         AllCommonStuff.RecCount = AllCommonStuff.RecCount + 1 ' count this record
@@ -272,11 +277,13 @@ Module MYOBODBC
             AllCommonStuff.DBasePhone = Companysrv.Get(AllCommonStuff.APIDataFile, AllCommonStuff.APICredentials, Nothing).PhoneNumber
             AllCommonStuff.DBaseFax = Companysrv.Get(AllCommonStuff.APIDataFile, AllCommonStuff.APICredentials, Nothing).FaxNumber
         Catch ex As Exception
+            AllCommonStuff.iMsgR = MsgBox("Unable to read the company details." & vbNewLine & ex.Message, , "MYOB Connection")
             Exit Sub
         End Try
         Try
             AllCommonStuff.CompanySerialNumber = Companysrv.Get(AllCommonStuff.APIDataFile, AllCommonStuff.APICredentials, Nothing).SerialNumber
         Catch ex As Exception
+            AllCommonStuff.iMsgR = MsgBox("Unable to read the company details." & vbNewLine & ex.Message, , "MYOB Connection")
             Exit Sub
         End Try
         AllCommonStuff.UserCountry = ""
@@ -289,8 +296,8 @@ Module MYOBODBC
         End If
         If AllCommonStuff.UserCountry = "" Then
             AllCommonStuff.sX = Companysrv.Get(AllCommonStuff.APIDataFile, AllCommonStuff.APICredentials, Nothing).EmailAddress
-            If InStr(AllCommonStuff.sX, "au") > 0 Then AllCommonStuff.UserCountry = "AU"
-            If InStr(AllCommonStuff.sX, "nz") > 0 Then AllCommonStuff.UserCountry = "NZ"
+            If Right(AllCommonStuff.sX, 3) = ".au" Then AllCommonStuff.UserCountry = "AU"
+            If Right(AllCommonStuff.sX, 3) = ".nz" Then AllCommonStuff.UserCountry = "NZ"
             AllCommonStuff.sX = Companysrv.Get(AllCommonStuff.APIDataFile, AllCommonStuff.APICredentials, Nothing).Address
             If InStr(AllCommonStuff.sX, "Wellington") > 0 Then AllCommonStuff.UserCountry = "NZ"
         End If

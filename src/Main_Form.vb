@@ -233,7 +233,7 @@ Public Class Main_Form
     ''' kept current by Timer1.
     ''' </summary>
     Public Sub MainFormPanelUpdate()
-        ShowCompany(ReportCompany)
+        ShowCompany(Replace(ReportCompany, "&", "&&"))
         sX = My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor _
                     & My.Application.Info.Version.Build & CStr(My.Application.Info.Version.MinorRevision)
         StatusBar1.Panels(0).Text = "Charity Reports" & " v" & sX
@@ -284,7 +284,7 @@ Public Class Main_Form
 
         LblUser.TextAlign = ContentAlignment.TopCenter
         LblUser.ForeColor = Color.Purple
-        LblUser.Text = ReportCompany
+        LblUser.Text = Replace(ReportCompany, "&", "&&")
 
     End Sub
     Public Sub MnuMyobFile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuMyobFile.Click
