@@ -335,6 +335,7 @@ Module RptCashFlow
             TotLastYr = AryJnlAmountLastYear(ArySub)
             sTxt = sTxt & CStr(ArySub) & " " & sCrtAcCode & " " & CStr(AryJnlAmountThisYear(ArySub)) & vbCrLf
 
+            AcSub = 0
             For I = 1 To TotAcSub
                 If AcCode(I) = sCrtAcCode Then
                     AcSub = I
@@ -469,6 +470,7 @@ Module RptCashFlow
             If IncludeJournals And AryJnlSource(ArySub) = "General" Then Okay = True
             If Not Okay Then Continue For
 
+            YearFlag = ""
             sX = AcCFlowCode(AcSub)
             If sX <> "" Then
                 MapCodeSub = 0
@@ -512,8 +514,8 @@ Module RptCashFlow
                         If sX1 >= "600" And sX1 <= "990" Then ReportAcType(ReportSub) = "ACCUM"
 
                         ' YearFlag ends as "LastYr" when both amounts are non-zero, because the
-                        ' last-year test runs second. It is module level and not cleared per line,
-                        ' so a line with both amounts zero keeps the value set by an earlier line.
+                        ' last-year test runs second. It is cleared for each line above, so a line
+                        ' with both amounts zero, or with no map code, marks no bank active.
                         AmtThisYr = AryJnlAmountThisYear(ArySub)
 
                         If AmtThisYr <> 0 Then
@@ -743,7 +745,7 @@ NextJnlLine:
                 sX = "Copy of " & OutputFileName
                 FileCopy(OutputFilePath & OutputFileName, OutputFilePath & sX)
             Else
-                sTxt = "The " & sX & " Template file " & OutputFileName & " does not exist." & vbCrLf
+                sTxt = "The Template file " & OutputFileName & " does not exist." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "File not found")
                 Exit Sub
@@ -760,6 +762,7 @@ NextJnlLine:
                 sTxt = "There are not enough Work Sheets in Template file " & OutputFileName & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
 
@@ -783,13 +786,14 @@ NextJnlLine:
                 sTxt = "The Work Sheet 'SCF' in Template file " & OutputFileName & " can not be found." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
 
             SheetAbbreviation = "SCF"
 
             FindStartRow()
-            If Not ExitOkay Then Exit Sub
+            If Not ExitOkay Then XLWB.Close(False) : XLAPP.Quit() : Exit Sub
 
         End If
 
@@ -1112,14 +1116,16 @@ Cont:
         XLWS.Cells(XLRow, DescrCol).Value = "Net Change in Cash for the Period"
         XLWS.Range(XLWS.Cells(XLRow, "A"), XLWS.Cells(XLRow, sRightCol)).NumberFormat = "$##,##,###,##0;($###,###,##0)"
         AmtV = ClosingCashThisYear - OpeningCashThisYear
+        TotV = TotalOPRevThisYear - TotalOPExpThisYear + TotalInvRevThisYear - TotalInvExpThisYear + TotalAccumulatedThisYear
         TotAmtV = AmtV - TotV
-        ' If the change in bank balances is within 2 of TotV, the last net flow written above,
-        ' TotV is shown instead. Rounding differences therefore do not appear. For example,
+        ' If the change in bank balances is within 2 of TotV, the same year's net flow written
+        ' above, TotV is shown instead. Rounding differences therefore do not appear. For example,
         ' 6501.40 against 6500 differs by 1.40, so 6500 is shown.
         If TotAmtV > -2 And TotAmtV < 2 Then AmtV = TotV
         XLWS.Cells(XLRow, AmountThisYrCol).Value = CStr(AmtV)
         If IncludeLastYear Then
             AmtV = ClosingCashLastYear - OpeningCashLastYear
+            TotV = TotalOPRevlastYear - TotalOPExplastYear + TotalInvRevlastYear - TotalInvExpLastYear + TotalAccumulatedLastYear
             TotAmtV = AmtV - TotV
             If TotAmtV > -2 And TotAmtV < 2 Then AmtV = TotV
             XLWS.Cells(XLRow, AmountLastYrCol).Value = CStr(AmtV)
@@ -1239,6 +1245,7 @@ Cont:
                     If Not Okay Then Continue For
 
                     sCrtAcCode = AryJnlAcCode(ArySub)
+                    AcSub = 0
                     For I = 1 To TotAcSub
                         If AcCode(I) = sCrtAcCode Then
                             AcSub = I

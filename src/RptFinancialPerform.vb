@@ -277,7 +277,7 @@ Module RptFinancialPerform
                 sX = "Copy of " & OutputFileName
                 FileCopy(OutputFilePath & OutputFileName, OutputFilePath & sX)
             Else
-                sTxt = "The " & sX & " Template file " & OutputFileName & " does not exist." & vbCrLf
+                sTxt = "The Template file " & OutputFileName & " does not exist." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, , "File not found")
                 Exit Sub
@@ -294,6 +294,7 @@ Module RptFinancialPerform
                 sTxt = "There are not enough Work Sheets in Template file " & OutputFileName & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, , "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
 
@@ -312,17 +313,18 @@ Module RptFinancialPerform
                 sTxt = "The Work Sheet 'SFPER' in Template file " & OutputFileName & " can not be found." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, , "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
             SheetAbbreviation = "SFPER"
 
             FindStartRow()
-            If Not ExitOkay Then Exit Sub
+            If Not ExitOkay Then XLWB.Close(False) : XLAPP.Quit() : Exit Sub
         End If
 
         For SortSub = 1 To TotSortSub
             ' This recovers the report index stored in the sort key.
-            ReportSub = Val(Right(SortArray(SortSub), 6))
+            ReportSub = Val(Right(SortArray(SortSub), 5))
 
             If SortSub = 1 Then
                 Progress.PBar.Minimum = 0
@@ -373,6 +375,11 @@ Module RptFinancialPerform
                         XLWS.Cells(XLRow, DescrCol).Value = "Revenue"
                         XLRow = XLRow + 1
                         XLWS.Range(XLWS.Cells(XLRow, "A"), XLWS.Cells(XLRow, "A")).Font.Bold = False
+                    Else
+                        XLWS.Range(XLWS.Cells(XLRow, DescrCol), XLWS.Cells(XLRow, AmountThisYrCol)).Font.Bold = True
+                        XLWS.Cells(XLRow, DescrCol).Value = "Expenses"
+                        XLRow = XLRow + 1
+                        XLWS.Range(XLWS.Cells(XLRow, DescrCol), XLWS.Cells(XLRow, AmountThisYrCol)).Font.Bold = False
                     End If
                 Else
                     If sLastAcType <> "" Then

@@ -449,7 +449,7 @@ Module RptFinancialPosition
             ' the first 15 places keep the spaces from Space(SortLen).
             Mid(AllCommonStuff.SortArray(DataTransfer.ReportSub), 1, 15) = AllCommonStuff.sX3
             ' The index is left-aligned in five places, so indexes up to 99999 fit. SortLen must
-            ' stay 20 for this slot and the Right(…, 6) read below to line up.
+            ' stay 20 for this slot and the Right(…, 5) read below to line up.
             Mid(AllCommonStuff.SortArray(DataTransfer.ReportSub), 16, 5) = CStr(DataTransfer.ReportSub)
 
         Next
@@ -498,7 +498,7 @@ Module RptFinancialPosition
                 AllCommonStuff.sX = "Copy of " & AllCommonStuff.OutputFileName
                 FileCopy(AllCommonStuff.OutputFilePath & AllCommonStuff.OutputFileName, AllCommonStuff.OutputFilePath & AllCommonStuff.sX)
             Else
-                AllCommonStuff.sTxt = "The " & AllCommonStuff.sX & " Template file " _
+                AllCommonStuff.sTxt = "The Template file " _
                                 & AllCommonStuff.OutputFileName & " does not exist." & vbCrLf
                 AllCommonStuff.sTxt = AllCommonStuff.sTxt & " " & vbCrLf
                 AllCommonStuff.iMsgR = MsgBox(AllCommonStuff.sTxt, vbOKOnly, "File not found")
@@ -523,6 +523,7 @@ Module RptFinancialPosition
                                 & AllCommonStuff.OutputFileName & vbCrLf
                 AllCommonStuff.sTxt = AllCommonStuff.sTxt & " " & vbCrLf
                 AllCommonStuff.iMsgR = MsgBox(AllCommonStuff.sTxt, vbOKOnly, "Sheet not found")
+                AllCommonStuff.XLWB.Close(False) : AllCommonStuff.XLAPP.Quit()
                 Exit Sub
             End If
 
@@ -546,6 +547,7 @@ Module RptFinancialPosition
                                 & AllCommonStuff.OutputFileName & " can not be found." & vbCrLf
                 AllCommonStuff.sTxt = AllCommonStuff.sTxt & " " & vbCrLf
                 AllCommonStuff.iMsgR = MsgBox(AllCommonStuff.sTxt, vbOKOnly, "Sheet not found")
+                AllCommonStuff.XLWB.Close(False) : AllCommonStuff.XLAPP.Quit()
                 Exit Sub
             End If
 
@@ -556,6 +558,7 @@ Module RptFinancialPosition
             ' only when StartRow is 1.
             CommonRoutines.FindStartRow()
             If AllCommonStuff.ExitOkay = False Then
+                AllCommonStuff.XLWB.Close(False) : AllCommonStuff.XLAPP.Quit()
                 Exit Sub
             End If
 
@@ -566,11 +569,10 @@ Module RptFinancialPosition
         ' Now we printing to a file, so we select the file in which we want to save it
 
         For AllCommonStuff.SortSub = 1 To AllCommonStuff.TotSortSub
-            ' The sort key holds the report index in characters 16 to 20. Right(…, 6) also takes
-            ' character 15, which is still a space unless the code part filled all 15 places, and
-            ' Val skips spaces. Example: code part "1010001" with index 7 gives "1010001        7
-            ' ". Right 6 of that is " 7    ", which Val reads as 7.
-            DataTransfer.ReportSub = Val(Right(AllCommonStuff.SortArray(AllCommonStuff.SortSub), 6))
+            ' The sort key holds the report index in characters 16 to 20, and Val skips the spaces
+            ' after it. Example: code part "SFPOS100" with index 7 gives "SFPOS100       7    ".
+            ' Right 5 of that is "7    ", which Val reads as 7.
+            DataTransfer.ReportSub = Val(Right(AllCommonStuff.SortArray(AllCommonStuff.SortSub), 5))
             ' holds the correct ReportCode value
 
             If AllCommonStuff.SortSub = 1 Then

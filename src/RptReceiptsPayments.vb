@@ -534,7 +534,7 @@ Module RptReceiptsPayments
                 sX = "Copy of " & OutputFileName
                 FileCopy(OutputFilePath & OutputFileName, OutputFilePath & sX)
             Else
-                sTxt = "The " & sX & " Template file " & OutputFileName & " does not exist." & vbCrLf
+                sTxt = "The Template file " & OutputFileName & " does not exist." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "File not found")
                 Exit Sub
@@ -550,6 +550,7 @@ Module RptReceiptsPayments
                 sTxt = "There are not enough Work Sheets in Template file " & OutputFileName & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
 
@@ -568,20 +569,21 @@ Module RptReceiptsPayments
                 sTxt = "The Work Sheet 'SRP' in Template file " & OutputFileName & " can not be found." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
 
             SheetAbbreviation = "SRP"
 
             FindStartRow()
-            If ExitOkay = False Then Exit Sub
+            If ExitOkay = False Then XLWB.Close(False) : XLAPP.Quit() : Exit Sub
 
         End If
 
         For SortSub = 1 To TotSortSub
             ' The index is taken back from the tail of the sort key. Val ignores the blank
-            ' padding, so " 3    " gives 3.
-            ReportSub = Val(Microsoft.VisualBasic.Right(SortArray(SortSub), 6))
+            ' padding, so "3    " gives 3.
+            ReportSub = Val(Microsoft.VisualBasic.Right(SortArray(SortSub), 5))
 
 
             If SortSub = 1 Then
@@ -685,15 +687,16 @@ Module RptReceiptsPayments
 
                     End If
 
-                    ' When the previous section was capital payments, no heading is written for
-                    ' the next section.
+                    ' When the previous section was capital payments, or the next code is a bank
+                    ' or cash code from SRP600 on, whose lines are not printed, no heading is
+                    ' written for the next section.
                     If sLastCode >= "SRP410" And sLastCode <= "SRP490" Then
                         sLastHeading = "Total Capital Payments"
                         SubTotalThisYear = TotalCapitalPaymentsThisYear
                         SubTotalLastYear = TotalCapitalPaymentsLastYear
                         PrintSummary()
 
-                    Else
+                    ElseIf sCrtCode < "SRP600" Then
 
                         XLWS.Cells(XLRow, DescrCol).font.bold = True
                         ' If the new code falls in none of these ranges, sCrtHeading keeps

@@ -207,7 +207,7 @@ NxtAc:
                     ReportAmountLastYear(ReportSub) = ReportAmountLastYear(ReportSub) + BalSheetBalanceLastYear(AcSub)
                     sX = ReportCode(ReportSub)
                     sX1 = Mid(sX, 4)
-                    ReportAcType(MaxReportSub) = ReportCode(ReportSub)
+                    ReportAcType(ReportSub) = ReportCode(ReportSub)
                 End If
 NxtMapCode:
             Next
@@ -310,7 +310,7 @@ NextAcct:
                 sX = "Copy of " & OutputFileName
                 FileCopy(OutputFilePath & OutputFileName, OutputFilePath & sX)
             Else
-                sTxt = "The " & sX & " Template file " & OutputFileName & " does not exist." & vbCrLf
+                sTxt = "The Template file " & OutputFileName & " does not exist." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "File not found")
                 Exit Sub
@@ -325,6 +325,7 @@ NextAcct:
                 sTxt = "There are not enough Work Sheets in Template file " & OutputFileName & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
             SheetFound = 0
@@ -342,12 +343,13 @@ NextAcct:
                 sTxt = "The Work Sheet 'SRC' in Template file " & OutputFileName & " can not be found." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
             SheetAbbreviation = "SRC"
             ' DoNewPage starts writing template output at StartRow.
             FindStartRow()
-            If ExitOkay = False Then Exit Sub
+            If ExitOkay = False Then XLWB.Close(False) : XLAPP.Quit() : Exit Sub
         End If
         For SortSub = 1 To TotSortSub
             ' Right(…, 6) takes the blank column 15 plus the index columns 16 to 20, and Val
@@ -414,14 +416,14 @@ NextAcct:
                     ' PrintLastTotal is called when either year's running total is non-zero, but
                     ' it only writes a total line when this year's total is non-zero.
                     If TotalAmountThisYear <> 0 Or TotalAmountLastYear <> 0 Then PrintLastTotal()
-                    ' "Total Resources" is written once, on the first move past SRC4. Only the
-                    ' this-year amount is shown.
+                    ' "Total Resources" is written once, on the first move past SRC4.
                     If sCrtAcType > "SRC4" And TotalResHdg = 0 Then
                         XLWS.Range(XLWS.Cells(XLRow, "A"), XLWS.Cells(XLRow, AmountThisYrCol)).Font.Bold = True
                         XLWS.Cells(XLRow, AmountThisYrCol).numberformat = _
                                 "$##,###,##0;[Red]($###,###,##0)"
                         XLWS.Cells(XLRow, DescrCol).Value = "Total Resources"
                         XLWS.Cells(XLRow, AmountThisYrCol).Value = CStr(TotalResourcesThisYear)
+                        If IncludeLastYear Then XLWS.Cells(XLRow, AmountLastYrCol).Value = CStr(TotalResourcesLastYear)
                         XLRow = XLRow + 2
                         XLWS.Range(XLWS.Cells(XLRow, "A"), XLWS.Cells(XLRow, AmountThisYrCol)).Font.Bold = False
                         TotalResHdg = -1

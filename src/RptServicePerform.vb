@@ -208,7 +208,7 @@ Module RptServicePerform
                             ReportSub = TotReportSub
                             ReportCode(ReportSub) = AryMapCode(MapCodeSub)
                             ReportDescr(ReportSub) = AryMapCodeDescr(MapCodeSub)
-                            ReportAcType(ReportSub) = Microsoft.VisualBasic.Left(sCrtAcCode, 1)
+                            ReportAcType(ReportSub) = Microsoft.VisualBasic.Left(AcCode(AcSub), 1)
                         End If
                         ReportAmountThisYear(ReportSub) = ReportAmountThisYear(ReportSub) + ProfitLossThisYear(AcSub)
                         ReportAmountLastYear(ReportSub) = ReportAmountLastYear(ReportSub) + ProfitLossLastYear(AcSub)
@@ -296,7 +296,7 @@ Module RptServicePerform
                 sX = "Copy of " & OutputFileName
                 FileCopy(OutputFilePath & OutputFileName, OutputFilePath & sX)
             Else
-                sTxt = "The " & sX & " Template file " & OutputFileName & " does not exist." & vbCrLf
+                sTxt = "The Template file " & OutputFileName & " does not exist." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "File not found")
                 Exit Sub
@@ -311,6 +311,7 @@ Module RptServicePerform
                 sTxt = "There are not enough Work Sheets in Template file " & OutputFileName & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
             SheetFound = 0
@@ -328,13 +329,14 @@ Module RptServicePerform
                 sTxt = "The Work Sheet 'SSP' in Template file " & OutputFileName & " can not be found." & vbCrLf
                 sTxt = sTxt & " " & vbCrLf
                 iMsgR = MsgBox(sTxt, vbOKOnly, "Sheet not found")
+                XLWB.Close(False) : XLAPP.Quit()
                 Exit Sub
             End If
             SheetAbbreviation = "SSP"
             ' This must succeed before writing, because DoNewPage starts template output at
             ' StartRow.
             FindStartRow()                                 '   find starting line to print to
-            If Not ExitOkay Then Exit Sub
+            If Not ExitOkay Then XLWB.Close(False) : XLAPP.Quit() : Exit Sub
         End If
 
         For ReportSub = 1 To TotReportSub
@@ -358,7 +360,7 @@ Module RptServicePerform
 
             If ReportSub = 1 Then DoNewPage()
 
-            If sLastAcType = "" And ReportOutputType = "Template" Then  'print date range heading 
+            If ReportSub = 1 And ReportOutputType = "Template" Then  'print date range heading 
                 PrintDateHeading()
             End If
 

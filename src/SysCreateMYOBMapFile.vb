@@ -1096,12 +1096,12 @@ CloseAndExit:
 
         Try
             XLWB.Close()
-            XLWB = Nothing
             XLAPP.Quit()
+            If Runtime.InteropServices.Marshal.IsComObject(XLWS) Then Runtime.InteropServices.Marshal.ReleaseComObject(XLWS)
+            If Runtime.InteropServices.Marshal.IsComObject(XLWB) Then Runtime.InteropServices.Marshal.ReleaseComObject(XLWB)
+            If Runtime.InteropServices.Marshal.IsComObject(XLAPP) Then Runtime.InteropServices.Marshal.ReleaseComObject(XLAPP)
+            XLWB = Nothing
             XLAPP = Nothing
-            Runtime.InteropServices.Marshal.ReleaseComObject(XLWS)
-            Runtime.InteropServices.Marshal.ReleaseComObject(XLWB)
-            Runtime.InteropServices.Marshal.ReleaseComObject(XLAPP)
         Catch ex As Exception
             'If a problem occurs - nothing can be done
         End Try

@@ -100,7 +100,8 @@ Public Class Tier3Tests
 
     ''' <summary>
     ''' With Preferences set to a Tier 3 template, the statement goes into the template's own sheet
-    ''' on the rows below its heading, and the other sheets stay as they were.
+    ''' on the rows below its heading, and the other sheets stay as they were: named in the order
+    ''' of the contents, the policies stating the basis of preparation.
     ''' </summary>
     <Fact>
     Public Sub AStatementGoesIntoItsTemplateSheetBelowTheHeading()
@@ -126,6 +127,9 @@ Public Class Tier3Tests
             Assert.Equal(45242D, Amount(Surplus.Cell("D")))
             Assert.Equal(53878D, Amount(Surplus.Cell("E")))
             Assert.Equal("CASH FLOWS", Book.Worksheet("SCF").Cell(Heading, "B").GetString())
+            Assert.Equal({"Contents", "Entity Info", "SSP", "SFPER", "SFPOS", "SCF", "POLICIES", "NOTES"}, Book.Worksheets.Select(Function(W) W.Name))
+            Assert.Equal("ENTITY INFORMATION", Book.Worksheet("Entity Info").Cell(Heading, "B").GetString())
+            Assert.Contains(Book.Worksheet("POLICIES").Column("B").CellsUsed(), Function(C) C.GetString().StartsWith("Our Entity is permitted by law to apply PBE SFR-A"))
         End Using
     End Sub
 
@@ -207,6 +211,76 @@ Public Class Tier3Tests
             Assert.Contains(Book.Worksheet(1).Column("B").CellsUsed(), Function(C) C.GetString() = "01/10/2025 to 31/03/2026")
         End Using
         Assert.Equal({11273D, 10985D}, ReadStatement(Folder & "SSP.XLSX")("Outputs for the Year"))
+    End Sub
+
+    ''' <summary>
+    ''' A template without the statement's sheet is refused with the code's message, and the
+    ''' template opened for it is closed again.
+    ''' </summary>
+    <Theory>
+    <InlineData("MnuRprServPerf3_Click", "SSP")>
+    <InlineData("MnuRptFinPerf_Click", "SFPER")>
+    <InlineData("MnuRptFinPos_Click", "SFPOS")>
+    <InlineData("MnuRptCashFlow_Click", "SCF")>
+    Public Sub ATemplateWithoutTheSheetIsRefusedAndClosed(Handler As String, Sheet As String)
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
+        Using Book As New XLWorkbook()
+            Book.AddWorksheet("Contents") : Book.AddWorksheet("NOTES")
+            Book.SaveAs(Folder & "TEMPLATE.XLSX")
+        End Using
+        ReportOutputType = "Template"
+        ReportServPerfPath = Folder : ReportServPerfName = "TEMPLATE.XLSX"
+        ReportFinPerfPath = Folder : ReportFinPerfName = "TEMPLATE.XLSX"
+        ReportFinPosnPath = Folder : ReportFinPosnName = "TEMPLATE.XLSX"
+        ReportCFLowPath = Folder : ReportCFLowName = "TEMPLATE.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu(Handler)
+            Assert.True(Boxes.Said("The Work Sheet '" & Sheet & "' in Template file TEMPLATE.XLSX can not be found."))
+        End Using
+        Assert.Equal(0, XLAPP.Workbooks.Count)
+    End Sub
+
+    ''' <summary>
+    ''' Codes a user adds to the report code file: a 15 character revenue code gets its own line
+    ''' with its accounts' amounts, and a second output of the service performance in a template
+    ''' keeps the one date heading.
+    ''' </summary>
+    <Fact>
+    Public Sub CodesAddedToTheReportCodeFileAreWritten()
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
+        File.Copy(BesideTheProgram & "NFP-Report-Codes-Tier3.xlsx", Folder & "CODES.XLSX")
+        Using Book As New XLWorkbook(Folder & "CODES.XLSX")
+            Dim Row = Book.Worksheet(1).LastRowUsed().RowNumber()
+            Book.Worksheet(1).Cell(Row + 1, "A").Value = "SFPER100-KOHA01" : Book.Worksheet(1).Cell(Row + 1, "B").Value = "Koha received"
+            Book.Worksheet(1).Cell(Row + 2, "A").Value = "SSP210" : Book.Worksheet(1).Cell(Row + 2, "B").Value = "Hall hire provided"
+            Book.Save()
+        End Using
+        ReportCodePath = Folder : ReportCodeName = "CODES.XLSX"
+        SetMapCodes(Folder & "MAP.XLSX", "F", New Dictionary(Of String, String) From {{"4-1300", "SFPER100-KOHA01"}})
+        SetMapCodes(Folder & "MAP.XLSX", "E", New Dictionary(Of String, String) From {{"4-2200", "SSP210"}})
+        ReportFinPerfPath = Folder : ReportFinPerfName = "SFPER.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu("MnuRptFinPerf_Click")
+        End Using
+        Dim Rows = ReadStatement(Folder & "SFPER.XLSX")
+        Assert.Equal({11931D, 11725D}, Rows("Koha received"))
+        Assert.Equal({98093D, 104015D}, Rows("Total Revenue"))
+
+        TemplateTier3Path = Folder : TemplateTier3Name = "TEMPLATE.XLSX"
+        Using Boxes As New Dialogs
+            Boxes.Handle("FilterCreateTemplate", Sub(F) Press(F, "CmdOkay"))
+            SysCreateTemplate.CreateTemplate()
+        End Using
+        ReportOutputType = "Template"
+        ReportServPerfPath = Folder : ReportServPerfName = "TEMPLATE.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            ClickMenu("MnuRprServPerf3_Click")
+        End Using
+        Using Book As New XLWorkbook(Folder & "TEMPLATE.XLSX")
+            Dim Texts = Book.Worksheet("SSP").Column("B").CellsUsed().Select(Function(C) C.GetString()).ToList()
+            Assert.Contains("Hall hire provided", Texts)
+            Assert.Single(Texts.Where(Function(T) T.StartsWith("For the ")))
+        End Using
     End Sub
 
     ''' <summary>With tier 4 set in Preferences these statements refuse with the code's message and ask nothing.</summary>

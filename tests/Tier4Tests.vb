@@ -36,8 +36,8 @@ Public Class Tier4Tests
 
     ''' <summary>
     ''' Resources and Commitments: balances grouped by SRC code, last year's column from the
-    ''' balance sheet a year before, whatever an earlier statement left in the report arrays; the
-    ''' unregistered program stops after ten codes with its notice.
+    ''' balance sheet a year before, whatever an earlier statement left in the report arrays, in the
+    ''' total of the resources too; the unregistered program stops after ten codes with its notice.
     ''' </summary>
     <Fact>
     Public Sub ResourcesAndCommitmentsWritesBothYearsOfTheSampleFile()
@@ -55,6 +55,7 @@ Public Class Tier4Tests
         Assert.Equal({1092.5D, 1092.5D}, Rows("Debtors"))
         Assert.Equal({5107.35D, 2437.5D}, Rows("GST refund due"))
         Assert.Equal({83342D, 75380D}, Rows("Other resources"))
+        Assert.Equal({116146.5D, 99518.25D}, Rows("Total Resources"))
         Assert.Equal({2645D, 2645D}, Rows("Creditors"))
         Assert.Equal({10000D, 12500D}, Rows("Loans"))
         Using Book As New XLWorkbook(Folder & "RC.XLSX")
