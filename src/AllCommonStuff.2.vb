@@ -414,6 +414,12 @@ ErrorHandler:
             Catch ex As Exception
                 MsgBox("An error has occurred when testing Excel")
                 Okay = False
+                ' An Excel started before the failure is closed as well, if it still answers.
+                Try
+                    If XLAPP IsNot Nothing Then XLAPP.Quit()
+                Catch
+                End Try
+                XLAPP = Nothing
             End Try
         End If
 

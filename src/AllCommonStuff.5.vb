@@ -323,6 +323,8 @@ FEX:
         For J = 1 To Len(sDataRec)                                              ' go through byte by byte.
 
             Chr = Mid$(sDataRec, J, 1)
+            ' A comma not followed by three digits ends a $ amount, so it splits as any comma does.
+            If Chr = "," And fltr And Not Mid$(sDataRec, J + 1, 3) Like "###" Then fltr = 0
             If Chr = "," And Not fltr And Not FoundStart Then                 ' Chr is a comma so no filter, since beg. of item isn't a quote.
                 If N < iNbrItems Then
                     N = N + 1
@@ -344,8 +346,9 @@ FEX:
                         If sX <> "" And FoundStart Then FoundStart = 0
                     End If
                 End If
-                ' After a $ a comma no longer splits the item until a decimal point or a space
-                ' ends the filter, which keeps $1,234.50 as one amount.
+                ' After a $ a comma no longer splits the item until a decimal point, a space or a
+                ' comma without three digits after it ends the filter, which keeps $1,234.50 as one
+                ' amount.
                 If Chr = "$" Then fltr = -1
                 If Chr = "." And fltr Then fltr = 0
 
@@ -471,15 +474,10 @@ FEX:
         Dim D, DM, H, DL, sTime, sDay As String
         sDay = FileDateTime(sOldFile)   'should return 08/06/2006 19:04:34
 
-        If WinDateFormat = "DMY" Then
-            ' Mths must have an entry at index 12, since M is the month number 1 to 12 read from
-            ' the file's date stamp.
-            M = CShort(Mid$(sDay, 4, 2))
-        Else
-            M = CShort(Mid$(sDay, 1, 2))
-        End If
-        ' The first two characters are the day under DMY and the month otherwise.
-        DM = Mths(M) & Mid$(sDay, 1, 2)
+        ' Mths must have an entry at index 12, since M is the month number 1 to 12 of the file's
+        ' date stamp. Month and day are read from the date itself, whatever the short date format.
+        M = Month(FileDateTime(sOldFile))
+        DM = Mths(M) & Format(FileDateTime(sOldFile), "dd")
         D = InStr(sDay, " ")
         H = InStr(sDay, ":")
         ' Example: "08/06/2006 19:04:34" gives D = 11, H = 14, so DL = 2 and sTime = "1904";

@@ -46,7 +46,7 @@ Partial Module AllCommonStuff
             OneReport.CDLSave.FilterIndex = 2
         End If
 
-        OneReport.CDLSave.ShowDialog()
+        If OneReport.CDLSave.ShowDialog() <> DialogResult.OK Then Exit Sub
 
         sFullFile = OneReport.CDLSave.FileName
         For iPos = Len(sFullFile) To 1 Step -1
@@ -62,10 +62,10 @@ Partial Module AllCommonStuff
             NewOutName = sFullFile
         End If
 
-        ' Everything from the first dot is dropped, so "Report.v2.csv" becomes "Report" and the
-        ' extension checks below always append one.
-        N = InStr(NewOutName, ".")
-        If N > 0 Then NewOutName = Left(NewOutName, N - 1)
+        ' For Excel and text output the extension from the last dot is dropped, so "Report.v2.csv"
+        ' becomes "Report.v2" and the extension checks below append one.
+        N = InStrRev(NewOutName, ".")
+        If N > 0 And (OutputFileType = "EXCEL" Or OutputFileType = "TXT") Then NewOutName = Left(NewOutName, N - 1)
         If OutputFileType = "EXCEL" Then
             If Excel2003 And UCase(Right(NewOutName, 4)) <> ".XLS" Then
                 NewOutName = NewOutName & ".XLS"
@@ -77,7 +77,8 @@ Partial Module AllCommonStuff
         If OutputFileType = "TXT" And UCase(Right(NewOutName, 4)) <> ".TXT" Then
             NewOutName = NewOutName & ".TXT"
         End If
-        ' True stored in a Short gives -1. iRslt is 0 only when the message box is cancelled.
+        ' True stored in a Short gives -1. iRslt is 0 only when the message box or the file dialog
+        ' is cancelled.
         iRslt = True
     End Sub
 
@@ -112,9 +113,9 @@ Partial Module AllCommonStuff
         Slash = NbrFound
         CountChar(FmtStr, "-", NbrFound)
         Minus = NbrFound
-        ' Two dates with two slashes each give 4. Any other slash count falls back to "-" as the
-        ' separator.
-        If Slash = 4 Then
+        ' Two dates with two slashes each give 4, one date gives 2. Any other slash count falls
+        ' back to "-" as the separator.
+        If Slash = 4 Or Slash = 2 Then
             SlshOrDash = "/"
         Else
             SlshOrDash = "-"
@@ -128,11 +129,14 @@ Partial Module AllCommonStuff
         For iNbr = 1 To 12
             If InStr(sDataRec, Months(iNbr)) > 0 Then ProcessDate = True
         Next
+        ' Cleared, so that a header without dates does not keep the previous header's.
+        sFromDate = "" : sToDate = ""
         If ProcessDate Then
             N = InStr(sDataRec, "through")
             If N > 0 Then
-                ' N - 2 drops the space before "through", and N + 7 skips the word itself.
-                sX = Left(sDataRec, N - 2)
+                ' N - 2 drops the space before "through", and N + 7 skips the word itself. A date
+                ' that starts with "through" has nothing before it.
+                sX = Left(sDataRec, Math.Max(N - 2, 0))
                 sXZ = Mid(sDataRec, N + 7)
             Else 'if there is no "through" then all this must only apply to the FIRST date
                 sX = sDataRec
@@ -196,8 +200,8 @@ Partial Module AllCommonStuff
         Dim DoMPd As Short
         Dim DoMYtd As Short
         DoMPd = 0 : DoMYtd = 0
-        ' sFromDate and sToDate are module fields that are never cleared here, so if no month is
-        ' found they keep the previous header's values.
+        ' sFromDate and sToDate are module fields, cleared above, so if no month is found no
+        ' counts are made.
         If sFromDate = "" Or sToDate = "" Then
         Else
             ' For other reports the period runs From to To, and the year to date runs from
@@ -381,8 +385,8 @@ Partial Module AllCommonStuff
         Dim iPoint As Short
         iPoint = InStr(FmtStr, ".")
         K = N - iPoint
-        ' K equals N only when there is no point. A single decimal digit is padded only when 2
-        ' places are asked for.
+        ' K equals N only when there is no point. Otherwise K decimal digits are padded to the
+        ' places asked for.
         Select Case K
             Case N
                 If iPlaces = 3 Then FmtStr = FmtStr + ".000"
@@ -390,6 +394,9 @@ Partial Module AllCommonStuff
                 If iPlaces = 1 Then FmtStr = FmtStr + ".0"
             Case 1
                 If iPlaces = 2 Then FmtStr = FmtStr + "0"
+                If iPlaces = 3 Then FmtStr = FmtStr + "00"
+            Case 2
+                If iPlaces = 3 Then FmtStr = FmtStr + "0"
         End Select
     End Sub
 
@@ -418,7 +425,9 @@ Partial Module AllCommonStuff
         Dim Zeros As Short
         Zeros = 0
         PointInFmtStr = InStr(FmtStr, ".")
-        If PointInFmtStr = 0 Then Zeros = 3
+        ' The lengths below are of figures with a point and two decimals; Zeros makes up for a
+        ' figure with no point (3) or with another number of decimals.
+        If PointInFmtStr = 0 Then Zeros = 3 Else Zeros = PointInFmtStr + 2 - Len(FmtStr)
 
         If Left(FmtStr, 1) = "-" Then
             sX = Mid(FmtStr, 2) : FmtStr = "-"

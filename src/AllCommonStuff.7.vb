@@ -123,8 +123,7 @@ Module AllCommonStuff
             If Asc(sK) < 45 Or Asc(sK) > 57 Then BadDate = True
         Next I
         ' Only the first and last separator are kept, so "1/2/3/2024" splits at the first and
-        ' third. If fewer than two separators are found, BadDate stays 0 even though sX is
-        ' replaced by the message text.
+        ' third. Fewer than two separators make the date bad as well.
         If Not BadDate And FirstSlash > 0 And SecondSlash > 0 Then
             sDD = Mid(sX, 1, FirstSlash - 1)
             If Len(sDD) = 1 Then sDD = "0" & sDD
@@ -139,6 +138,7 @@ Module AllCommonStuff
         Else
             sX = "Error in Date" & vbCrLf & vbCrLf & "The format should be dd/mm/yyyy" & vbCrLf
             iMsgR = MsgBox(sX, MsgBoxStyle.Information, "Problem in Date")
+            BadDate = True
         End If
     End Sub
 
@@ -385,7 +385,7 @@ L20:
     Public Function Roundit(ByRef X As Decimal, ByRef N As Integer) As Decimal
         ' This rounds half away from zero: 2.345 with N = 2 gives 2.35 and -2.345 gives -2.35. The
         ' rounded value is written back into X.
-        X = Math.Sign(X) * Int(Math.Abs(X * 10 ^ N) + 0.5) / 10 ^ N
+        X = Math.Sign(X) * Int(Math.Abs(X * CDec(10 ^ N)) + 0.5D) / CDec(10 ^ N)
     End Function
     Public Function RTrimChar(ByRef FmtStr As String, ByRef sX As String) As String
         RTrimChar = ""
@@ -428,7 +428,7 @@ Pt1:
         ' If the calculation raises an error, Resume Next moves on to Exit Sub and Z keeps its old
         ' value.
         On Error GoTo L0
-        Z = Math.Sign(Z) * Int(Math.Abs(Z * 10 ^ N) + 0.5) / 10 ^ N
+        Z = Math.Sign(Z) * Int(Math.Abs(Z * CDec(10 ^ N)) + 0.5D) / CDec(10 ^ N)
         Exit Sub
 L0:
         Resume Next

@@ -89,11 +89,12 @@ Partial Module AllCommonStuff
         sODBCStartDate = VB.Left(sStartYMD, 4) & "-" & VB.Mid(sStartYMD, 5, 2) & "-" & VB.Mid(sStartYMD, 7, 2)
         'Find out if report covers two Financial years.
         TwoFinancialYears = 0
-        ' Walks the months after the first. The period is flagged as spanning two financial years
+        ' Walks the months from the first. The period is flagged as spanning two financial years
         ' only when the year's last month comes before the period's last month; a period ending on
         ' that month stays in one year.
         N = NbrMthsPd - 1
         L = FstMthPd
+        If L = LastMonthInYear And N > 0 Then TwoFinancialYears = True
         For I = 1 To N
             L = L + 1
             If L > 12 Then L = L - 12
@@ -159,7 +160,7 @@ Partial Module AllCommonStuff
                 YY = YY - 1
                 MM = 12
             End If
-            DD = MthDays(MM)
+            DD = Date.DaysInMonth(YY, MM)
         End If
         sDD = DD
         If Len(sDD) = 1 Then sDD = "0" & sDD
@@ -169,7 +170,7 @@ Partial Module AllCommonStuff
         YY = Val(VB.Left(sODBCToDate, 4))
         MM = Val(VB.Mid(sODBCToDate, 6, 2))
         DD = Val(VB.Mid(sODBCToDate, 9, 2))
-        If DD = MthDays(MM) Then
+        If DD = Date.DaysInMonth(YY, MM) Then
             MM = MM + 1
             If MM > 12 Then
                 YY = YY + 1
@@ -180,9 +181,9 @@ Partial Module AllCommonStuff
             sDD = "01"
         Else
             DD = DD + 1
-            ' Catches a day beyond the table's month length, such as 29 February when MthDays(2)
-            ' holds 28, and rolls to the 1st of the next month.
-            If DD > MthDays(MM) Then
+            ' Catches a day beyond the month's length in that year, such as 29 February 2025, and
+            ' rolls to the 1st of the next month.
+            If DD > Date.DaysInMonth(YY, MM) Then
                 MM = MM + 1
                 If MM > 12 Then
                     YY = YY + 1
@@ -251,6 +252,7 @@ Partial Module AllCommonStuff
                         If sX <> "" Then
                             ' The letters P and F in ContactDetails select the phone and fax
                             ' parts.
+                            sChr = ""
                             If InStr(sX, "P") <> 0 Then
                                 sChr = "Phone: " & DBasePhone
                             End If

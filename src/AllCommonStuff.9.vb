@@ -246,10 +246,10 @@ Line002:
 
         ExitOkay = False
 
-        XLAPP = New Microsoft.Office.Interop.Excel.Application
-
-        ' Otherwise no workbook is added here and XLWB must already hold an open workbook.
+        ' Otherwise no Excel is started and no workbook added here: XLWB must already hold an open
+        ' workbook, in the Excel that XLAPP holds.
         If NeedNewFile Or ReportOutputType = "StandAlone" Or RptNo = "TEMPLATE" Then
+            XLAPP = New Microsoft.Office.Interop.Excel.Application
             Try
                 XLWB = XLAPP.Workbooks.Add
                 ' True stored in a Short becomes -1.

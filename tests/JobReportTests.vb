@@ -244,6 +244,61 @@ Public Class JobReportTests
         End Using
     End Sub
 
+    ''' <summary>Cancelled at the save dialog, a report writes no file, not even over the last one.</summary>
+    <Fact>
+    Public Sub CancellingTheSaveDialogWritesNoReport()
+        Using Start()
+            Months(2, 2) : Options("FilterJBPLS", "") : Tick("120")
+            Run(Forms.Main_Form.MnuJobPL).Dispose()
+            File.Delete(Output)
+            Boxes.Texts.Clear()
+            Boxes.Handle("DialogForm", Sub(f) Descendants(f).OfType(Of Button).First(Function(B) B.Text.Replace("&", "") = "Cancel").PerformClick())
+            Forms.Main_Form.MnuJobPL.PerformClick()
+            Assert.False(File.Exists(Output))
+            Assert.False(Boxes.Said("file has been created"))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The reports' figures: a half rounds away from zero, the decimals asked for are shown, and
+    ''' commas group the thousands whatever the number of decimals.
+    ''' </summary>
+    <Fact>
+    Public Sub FiguresRoundHalvesUpShowTheirDecimalsAndGroupTheThousands()
+        Assert.Equal("1.01", Figure("1.005", 2))
+        Assert.Equal("(1.01)", Figure("-1.005", 2))
+        Assert.Equal("1,234.5", Figure("1234.5", 1))
+        Assert.Equal("1,234,567.125", Figure("1234567.125", 3))
+        Assert.Equal("(1,234.567)", Figure("-1234.567", 3))
+        Dim Rounded = 1.005D
+        Roundit(Rounded, 2)
+        Assert.Equal(1.01D, Rounded)
+    End Sub
+
+    Private Shared Function Figure(Value As String, Places As Short) As String
+        PrepareFigs(Value, Places, 0S, 20S, 0S, "", 0)
+        Return Value.Trim()
+    End Function
+
+    ''' <summary>
+    ''' A date typed without separators is bad, with the code's message; a report heading that starts
+    ''' with "through" gives its month as the end of the period.
+    ''' </summary>
+    <Fact>
+    Public Sub DatesWithoutSeparatorsAreBadAndThroughGivesTheEndMonth()
+        Using Messages As New Dialogs
+            Dim Typed = "01042025", Bad As Short = 0
+            FixdateNZ(Typed, Bad)
+            Assert.NotEqual(0S, Bad)
+            Assert.True(Messages.Said("Error in Date"))
+        End Using
+        AMod1_Startup()
+        Dim Heading As String = "", PeriodMonths As Object = 0, YearMonths As Object = 0
+        GetReportDate(Heading, "through July 2025", "BGTCN", 0, PeriodMonths, YearMonths)
+        Assert.Equal("through July 2025", Heading)
+        Assert.Equal("7", sToDate)
+    End Sub
+
     ''' <summary>Answers the month range dialog: months counted from April, in the year ending March 2026 unless told.</summary>
     Private Sub Months(FromMonth As Integer, ToMonth As Integer, Optional YearEnding As Integer = 2026)
         Boxes.Handle("DateRangeMth", Sub(f)

@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports ClosedXML.Excel
 
 ''' <summary>
-''' Maintenance > Create a MYOB Map File on the Kowhai sample company file, and the seed report code
-''' files the program copies for Create a Report Code File.
+''' Maintenance > Create a MYOB Map File on the Kowhai sample company file, the seed report code
+''' files the program copies for Create a Report Code File, and the data files it renames and reads.
 ''' </summary>
 Public Class MaintenanceTests
     ''' <summary>
@@ -83,5 +83,39 @@ Public Class MaintenanceTests
         Assert.Equal(Count, TotMapCodeSub)
         Assert.Equal("SSP200", AryMapCode(1))
         Assert.Equal(Descr, AryMapCodeDescr(Array.IndexOf(AryMapCode, Code)))
+    End Sub
+
+    ''' <summary>
+    ''' A renamed data file's name holds the month and day it was last written, also where the short
+    ''' date is month first without leading zeros.
+    ''' </summary>
+    <Theory>
+    <InlineData("2024-11-25", "Nov25")>
+    <InlineData("2024-03-05", "Mar05")>
+    Public Sub ARenamedDataFileHoldsTheMonthAndDayItWasWritten(Written As String, Stamp As String)
+        Dim Culture = Threading.Thread.CurrentThread.CurrentCulture
+        Dim Data = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".myo")
+        File.WriteAllText(Data, "")
+        File.SetLastWriteTime(Data, Date.ParseExact(Written, "yyyy-MM-dd", Nothing).AddHours(19))
+        AMod1_Startup()
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            WinDateFormat = "MDY"
+            MyobPath = Path.GetTempPath()
+            Dim NewName As String = ""
+            AddFileDateTime(Data, NewName, "Trust")
+            Assert.StartsWith(MyobPath & "Trust-" & Stamp & "-", NewName)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+            File.Delete(Data)
+        End Try
+    End Sub
+
+    ''' <summary>In a comma separated line a $ amount without cents ends at its comma; a thousands comma does not end one.</summary>
+    <Fact>
+    Public Sub ACommaAfterADollarAmountWithoutCentsEndsTheItem()
+        Dim Items(4) As String, Count As Short = 4
+        ParseCommas("$100,Hall,$1,250.00,GST", Items, Count)
+        Assert.Equal({"$100", "Hall", "$1250.00", "GST"}, Items.Skip(1))
     End Sub
 End Class

@@ -309,8 +309,8 @@ Public Class Tier3Tests
 
     ''' <summary>
     ''' The checks on the way answer with the code's messages: an empty report file name keeps the
-    ''' file dialog open, a typed range across two financial years is refused, and an account whose
-    ''' map code is not in the report code file stops the statement.
+    ''' file dialog open, a typed range across two financial years (from the year's last month too)
+    ''' is refused, and an account whose map code is not in the report code file stops the statement.
     ''' </summary>
     <Fact>
     Public Sub TheChecksOnTheWayAnswerWithTheCodesMessages()
@@ -328,15 +328,17 @@ Public Class Tier3Tests
 
         ReportFinPerfName = "SFPER.XLSX"
         DatefromKeys = True
-        Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            Boxes.Handle("DateRange", Sub(F)
-                                          Find(F, "TxtFrom").Text = "01/01/2025"
-                                          Find(F, "TxtTo").Text = "30/06/2025"
-                                          Press(F, "CmdOkay")
-                                      End Sub)
-            ClickMenu("MnuRptFinPerf_Click")
-            Assert.True(Boxes.Said("Your date range must be within one financial year"))
-        End Using
+        For Each Range In {"01/01/2025 30/06/2025", "01/03/2025 31/05/2025"}
+            Using Boxes = AnswerTheStatementsDialogs(0, 11)
+                Boxes.Handle("DateRange", Sub(F)
+                                              Find(F, "TxtFrom").Text = Range.Split(" "c)(0)
+                                              Find(F, "TxtTo").Text = Range.Split(" "c)(1)
+                                              Press(F, "CmdOkay")
+                                          End Sub)
+                ClickMenu("MnuRptFinPerf_Click")
+                Assert.True(Boxes.Said("Your date range must be within one financial year"))
+            End Using
+        Next
         DatefromKeys = False
 
         SetMapCodes(Folder & "MAP.XLSX", "F", New Dictionary(Of String, String) From {{"4-1100", "SFPER333"}})
@@ -345,6 +347,20 @@ Public Class Tier3Tests
             Assert.True(Boxes.Said("The Map Code SFPER333 for Account 4-1100 can not be found in your Map file"))
         End Using
         Assert.False(File.Exists(Folder & "SFPER.XLSX"))
+    End Sub
+
+    ''' <summary>
+    ''' The API's bounds of a typed period are the days just outside it in a leap year too, while
+    ''' the February of the statement's year (here 2025) has 28 days.
+    ''' </summary>
+    <Fact>
+    Public Sub ThePeriodsBoundsAreTheDaysJustOutsideItInALeapYear()
+        MthDays(2) = 28
+        Dim Before As String = "", After As String = ""
+        FindAPI_Dates("2024-03-01", "2024-05-31", Before, After)
+        Assert.Equal({"2024-02-29", "2024-06-01"}, {Before, After})
+        FindAPI_Dates("2024-02-01", "2024-02-28", Before, After)
+        Assert.Equal({"2024-01-31", "2024-02-29"}, {Before, After})
     End Sub
 
     ''' <summary>Gives accounts of the map file other codes in one code column (E to H), as a user edits the map.</summary>
