@@ -352,10 +352,9 @@ NextAcct:
             If ExitOkay = False Then XLWB.Close(False) : XLAPP.Quit() : Exit Sub
         End If
         For SortSub = 1 To TotSortSub
-            ' Right(…, 6) takes the blank column 15 plus the index columns 16 to 20, and Val
-            ' ignores the spaces. For example, " 3    " gives ReportSub 3. Indexes above 99999
-            ' would not fit the key.
-            ReportSub = Val(Right(SortArray(SortSub), 6))
+            ' Right(…, 5) takes the index columns 16 to 20, and Val ignores the spaces. For
+            ' example, "3    " gives ReportSub 3. Indexes above 99999 would not fit the key.
+            ReportSub = Val(Right(SortArray(SortSub), 5))
             If SortSub = 1 Then
                 Progress.PBar.Minimum = 0
                 Progress.PBar.Maximum = TotSortSub
