@@ -412,14 +412,15 @@ Partial Module ReportJBPLM
                     XLWS.Cells(XLRow, ActYtdPcntCol).Value = sLastYearPC
                 End If
             End If
-            ' Unlike the monthly layout, every type other than 4 and 8 is subtracted here.
+            ' Types 4 and 8 add to the grand totals and the other sections subtract. A "P" row
+            ' printed the grand totals themselves, so it leaves them unchanged.
             If sLastAcType = "4" Or sLastAcType = "8" Then
                 If Not PrintingGPOPEB Then
                     PLSGrandTotActPd = PLSGrandTotActPd + PLSGroupTotActPd
                     PLSGrandTotActYtd = PLSGrandTotActYtd + PLSGroupTotActYtd
                     PLSGrandTotActLastYr = PLSGrandTotActLastYr + PLSGroupTotActLastYr
                 End If
-            Else
+            ElseIf sLastAcType <> "P" Then
                 If Not PrintingGPOPEB Then
                     PLSGrandTotActPd = PLSGrandTotActPd - PLSGroupTotActPd
                     PLSGrandTotActYtd = PLSGrandTotActYtd - PLSGroupTotActYtd

@@ -1277,6 +1277,7 @@ SkipPrt:
                             For iNbr = 1 To 12
                                 PLMLevelTotal(I, iNbr) = 0
                             Next
+                            PLMLevelLastYear(I) = 0
                         Next
 
                         For I = 1 To 13
@@ -1311,8 +1312,10 @@ SkipPrt:
                         PLSOtherExpLastYr = 0
                         PLSGroupTotActPd = 0
                         PLSGroupTotActYtd = 0
+                        PLSGroupTotActLastYr = 0
                         PLSGrandTotActPd = 0
                         PLSGrandTotActYtd = 0
+                        PLSGrandTotActLastYr = 0
                         SubTotActPd = 0
                         SubTotActYtd = 0
                         SubTotLastYear = 0

@@ -299,6 +299,17 @@ Public Class JobReportTests
         Assert.Equal("7", sToDate)
     End Sub
 
+    ''' <summary>A report cut short at the unregistered row limit leaves none of its totals to the next.</summary>
+    <Fact>
+    Public Sub AReportAfterOneCutShortStartsFromNothing()
+        Using Start()
+            Months(0, 11) : Options("FilterJBPLS", "ChkLastYear ChkCents") : Tick("WGN")
+            Assert.Contains("Printing ceased", Run(Forms.Main_Form.CategoryPL).Worksheet(1).LastRowUsed().Cell("A").GetString())
+            Months(4, 4)
+            Assert.Equal({2372.5D, 2332.5D}, Figures(Run(Forms.Main_Form.CategoryPL).Worksheet(1), "Surplus/Deficit", "C", "D"))
+        End Using
+    End Sub
+
     ''' <summary>Answers the month range dialog: months counted from April, in the year ending March 2026 unless told.</summary>
     Private Sub Months(FromMonth As Integer, ToMonth As Integer, Optional YearEnding As Integer = 2026)
         Boxes.Handle("DateRangeMth", Sub(f)
