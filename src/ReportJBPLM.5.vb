@@ -136,6 +136,7 @@ Partial Module ReportJBPLM
                         ' Builds YYYYMMDD from day, month and year positions, so a plain string
                         ' compare orders dates correctly.
                         sX = Right(sXDate, 4) & Mid(sXDate, 4, 2) & Left(sXDate, 2) 'YYYY MM DD
+                        If WinDateFormat <> "DMY" Then sX = Right(sXDate, 4) & Left(sXDate, 2) & Mid(sXDate, 4, 2) 'from MM/DD/YYYY
                         ' WeekEnd must hold 13 ascending YYYYMMDD dates (0 to 12). A date equal to
                         ' a week end goes into the earlier week because the loop stops at the
                         ' first match.
@@ -161,6 +162,7 @@ Partial Module ReportJBPLM
                     IsLastYear = False                      'assume not last year
 
                     sX = Mid(sXDate, 7) & Mid(sXDate, 4, 2) & Left(sXDate, 2)   'YYYY MM DD
+                    If WinDateFormat <> "DMY" Then sX = Mid(sXDate, 7) & Left(sXDate, 2) & Mid(sXDate, 4, 2) 'from MM/DD/YYYY
                     ' Dates before the start of this year are counted only if they fall inside
                     ' last year's window. Anything older is dropped. Dates on or after
                     ' sThisYearFrom are always treated as this year.
@@ -192,6 +194,7 @@ Partial Module ReportJBPLM
                         End If
                         UpdateArray = False
                         sX = Mid(sXDate, 7) & Mid(sXDate, 4, 2) & Left(sXDate, 2)   'YYYY MM DD
+                        If WinDateFormat <> "DMY" Then sX = Mid(sXDate, 7) & Left(sXDate, 2) & Mid(sXDate, 4, 2) 'from MM/DD/YYYY
 
                         If RptNo = "JBPLM" Or RptNo = "CTPLM" Then UpdateArray = True
                         ' The period column only takes dates from sFromYMD to sToYMD. The monthly

@@ -364,8 +364,9 @@ TryjUST123PLM:
             sLastYearFrom = YY & Mid(sODBCFromDate, 6, 2) & Mid(sODBCFromDate, 9, 2)
             YY = Val(Mid(sToDate, 7, 4))
             YY = YY - 1
-            ' sToDate is dd/mm/yyyy, so day and month are swapped into yyyymmdd order here.
-            sLastYearTo = YY & Mid(sToDate, 4, 2) & Mid(sToDate, 1, 2)
+            ' The year is at 7-10 of sToDate in either date order, and the month and day are taken
+            ' from the yyyymmdd sThisYearTo.
+            sLastYearTo = YY & Mid(sThisYearTo, 5, 4)
             sODBCStartDate = Left(sLastYearFrom, 4) & "-" & Mid(sLastYearFrom, 5, 2) & "-01"
         End If
 
@@ -605,7 +606,7 @@ TryjUST123PLM:
                 sX = DateSerial(YYV, MMV, DDV + 7)
                 FixdateNZ(sX, BadDate)
 
-                FlipDateNZ(sX)
+                If WinDateFormat = "DMY" Then FlipDateNZ(sX) Else FlipDateUS(sX)
                 sX = "20" & sX
                 ' A week end past the report end gets replaced. The code steps forward one day at
                 ' a time from the previous week end, keeping the last day not after sToYMD, so the
@@ -620,7 +621,7 @@ TryjUST123PLM:
                         sX = DateSerial(YYV, MMV, DDV + 1)
                         FixdateNZ(sX, BadDate)
 
-                        FlipDateNZ(sX)
+                        If WinDateFormat = "DMY" Then FlipDateNZ(sX) Else FlipDateUS(sX)
                         sX = "20" & sX
                         If sX <= sToYMD Then
                             WeekEnd(iSub) = sX
@@ -787,10 +788,11 @@ TryjUST123PLM:
                 End If
 
                 If Okay = True And AmtV <> 0 Then
-                    ' The first of the transaction month is assembled as dd/mm/yyyy and then as
-                    ' yyyy-mm-dd.
+                    ' The first of the transaction month is assembled in the Windows date order,
+                    ' as dd/mm/yyyy or mm/dd/yyyy like the journal dates, and then as yyyy-mm-dd.
                     sXDate = "01/" & sMM & "/" & sYY
-                    sXThisDate = Mid(sXDate, 7, 4) & "-" & Mid(sXDate, 4, 2) & "-" & Left(sXDate, 2)
+                    If WinDateFormat <> "DMY" Then sXDate = sMM & "/01/" & sYY
+                    sXThisDate = sYY & "-" & sMM & "-01"
                     UpdateJobValues()
                 End If
 NoCategoryTrans:

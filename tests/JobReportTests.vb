@@ -310,6 +310,27 @@ Public Class JobReportTests
         End Using
     End Sub
 
+    ''' <summary>With Windows dates month first, the reports place each transaction as with dates day first.</summary>
+    <Fact>
+    Public Sub MonthFirstDatesGiveTheSameFigures()
+        Dim DayFirst = Threading.Thread.CurrentThread.CurrentCulture
+        Dim DateOrder = WinDateFormat
+        Dim MonthFirst = CType(DayFirst.Clone(), Globalization.CultureInfo)
+        MonthFirst.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
+        Threading.Thread.CurrentThread.CurrentCulture = MonthFirst
+        Try
+            Using Start()
+                Months(2, 2) : Options("FilterJBPLS", "ChkYTD") : Tick("120")
+                Assert.Equal({-7350D, 25650D}, Figures(Run(Forms.Main_Form.MnuJobPL).Worksheet(1), "Surplus/Deficit", "C", "D"))
+                Months(4, 4) : Options("FilterJBPLS", "ChkLastYear ChkCents") : Tick("WGN")
+                Assert.Equal({2372.5D, 2332.5D}, Figures(Run(Forms.Main_Form.CategoryPL).Worksheet(1), "Surplus/Deficit", "C", "D"))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = DayFirst
+            WinDateFormat = DateOrder
+        End Try
+    End Sub
+
     ''' <summary>Answers the month range dialog: months counted from April, in the year ending March 2026 unless told.</summary>
     Private Sub Months(FromMonth As Integer, ToMonth As Integer, Optional YearEnding As Integer = 2026)
         Boxes.Handle("DateRangeMth", Sub(f)
