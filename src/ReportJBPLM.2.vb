@@ -106,13 +106,13 @@ Partial Module ReportJBPLM
                             XLWS.Cells(XLRow, ValueCol(iNbr)).Value = FmtStr
                             If IncludePercentCols Then
                                 AmtV = GroupTot(MthNbr)
-                                ' This replaces the twelve-month sum in TotV with the month's
-                                ' sales figure.
-                                TotV = JobMthSalesPLM(MthNbr, LastJobSub)
+                                ' The month's sales figure goes in TotSales, so TotV keeps the
+                                ' twelve-month sum for the last-year difference.
+                                TotSales = JobMthSalesPLM(MthNbr, LastJobSub)
                                 ' Both sides must be non-zero, which also keeps the division away
                                 ' from zero. For example, 2500 against sales of 10000 gives 25.
-                                If (AmtV <> 0) And (TotV <> 0) Then
-                                    Pcnt = (AmtV / TotV) * 100
+                                If (AmtV <> 0) And (TotSales <> 0) Then
+                                    Pcnt = (AmtV / TotSales) * 100
                                     FmtStr = LTrim(Str(Pcnt))
                                     PreparePercent(FmtStr)
                                     ' Only non-zero percentages get the six-space padding.
@@ -125,7 +125,9 @@ Partial Module ReportJBPLM
                                         sMthPC = ""
                                     End If
                                 End If
-                                XLWS.Range(XLWS.Cells(XLRow, PercentageCol(iNbr)), XLWS.Cells(XLRow, PercentageCol(iNbr))).Interior.Color = RGB(RGBC1, RGBC2, RGBC3)
+                                If NeedRGB Then
+                                    XLWS.Range(XLWS.Cells(XLRow, PercentageCol(iNbr)), XLWS.Cells(XLRow, PercentageCol(iNbr))).Interior.Color = RGB(RGBC1, RGBC2, RGBC3)
+                                End If
                                 XLWS.Cells(XLRow, PercentageCol(iNbr)).Value = sMthPC
                             End If
                         Else
@@ -141,9 +143,9 @@ Partial Module ReportJBPLM
                             XLWS.Cells(XLRow, TotalCol).Value = FmtStr
                             If IncludePercentCols Then
                                 AmtV = GroupTot(13)
-                                TotV = JobYtdSalesPLM(LastJobSub)
-                                If (AmtV <> 0) And (TotV <> 0) Then
-                                    Pcnt = (AmtV / TotV) * 100
+                                TotSales = JobYtdSalesPLM(LastJobSub)
+                                If (AmtV <> 0) And (TotSales <> 0) Then
+                                    Pcnt = (AmtV / TotSales) * 100
                                     FmtStr = LTrim(Str(Pcnt))
                                     PreparePercent(FmtStr)
                                     sMthPC = Space(6) & FmtStr
@@ -235,9 +237,10 @@ Partial Module ReportJBPLM
                             XLWS.Cells(XLRow, LastYearCol).Value = sLastYear
 
                             If IncludePercentCols Then
-                                ' The percentage uses the group's last-year total even on a "P"
-                                ' row, where the printed value is the grand total.
+                                ' The percentage is of the printed value: the grand total on a
+                                ' "P" row, the group's last-year total otherwise.
                                 AmtV = PLMGroupTotLastYear
+                                If sLastAcType = "P" Then AmtV = PLMGrandTotLastYear
                                 TotV = JobLastYtdSalesPLM(LastJobSub)
                                 If (AmtV <> 0) And (TotV <> 0) Then
                                     Pcnt = (AmtV / TotV) * 100

@@ -190,6 +190,12 @@ Public Class JobReportTests
             Assert.Equal({31500D, 1D, 31500D, 0.95D}, Figures(Sheet, "Government Grants", "C", "D", "I", "J"))
             Assert.Equal({4200D, 4200D, 0.13D}, Figures(Sheet, "Salaries & Wages", "G", "I", "J"))
             Assert.Equal({25650D, 0.78D}, Figures(Sheet, "Surplus/Deficit", "I", "J"))
+
+            ' Last year's gross profit and surplus against last year's income of 31500.
+            Options("FilterJBPLM", "ChkPercent ChkLastYear")
+            Sheet = Run(Forms.Main_Form.MnuJobPLM).Worksheet(1)
+            Assert.Equal({28500D, 0.9D}, Figures(Sheet, "Gross Profit", "K", "L"))
+            Assert.Equal({24500D, 0.78D}, Figures(Sheet, "Surplus/Deficit", "K", "L"))
         End Using
     End Sub
 
