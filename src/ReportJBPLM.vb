@@ -592,10 +592,13 @@ TryjUST123PLM:
         ' Weekly mode reuses the 12 month slots for week-ending dates in yyyymmdd form, with
         ' WeekEnd(0) holding the start. The first week ends six days after the start date (day
         ' minus 1, plus 7). DateSerial rolls day overflow into the next month, so the 28th of a
-        ' 31-day month gives the 3rd of the next month.
+        ' 31-day month gives the 3rd of the next month. The week slots replace the months marked
+        ' above, and only they are counted.
         If (RptNo = "JBPLM" Or RptNo = "CTPLM") And ColumnsWeekly = True Then
             sTxt = sThisYearFrom
             WeekEnd(0) = sThisYearFrom
+            ReDim ValidMth(12)
+            NbrValidMths = 0
             For iSub = 1 To 12
                 DDV = Val(Right(sTxt, 2))
                 MMV = Val(Mid(sTxt, 5, 2))
@@ -892,9 +895,11 @@ NoCategoryTrans:
 
         ' Find the Starting and Ending month
         If RptNo = "JBPLM" Or RptNo = "CTPLM" Then
-            ' The monthly column count is taken from the month span here. The ValueCol and
-            ' PercentageCol arrays are sized from it.
-            If LstMthPd >= FstMthPd Then
+            ' The monthly column count is taken from the month span here, and weekly columns keep
+            ' the count of week ends. The ValueCol and PercentageCol arrays are sized from it.
+            If ColumnsWeekly Then
+                ' Counted with the week ends above.
+            ElseIf LstMthPd >= FstMthPd Then
                 NbrValidMths = LstMthPd - FstMthPd + 1
             Else
                 NbrValidMths = 12 - FstMthPd + 1 + LstMthPd
@@ -930,9 +935,10 @@ NoCategoryTrans:
                 If MthNbr > 12 Then
                     MthNbr = 1
                 End If
+                If ColumnsWeekly Then MthNbr = N
                 ValidMth(MthNbr) = True
-                ' Maps a calendar month to its column slot. With FstMthPd 7, July goes to slot 1
-                ' and June to slot 12.
+                ' Maps a calendar month, or a week slot to itself, to its column slot. With
+                ' FstMthPd 7, July goes to slot 1 and June to slot 12.
                 ValidMthColNbr(MthNbr) = N
                 ValueCol(N) = LTrim(Mid(sX, NextCol, 2))
                 NextCol = NextCol + 2

@@ -337,6 +337,22 @@ Public Class JobReportTests
         End Try
     End Sub
 
+    ''' <summary>Weekly columns, set on the options form as the print options come up, take a column a week to the end date.</summary>
+    <Fact>
+    Public Sub WeeklyColumnsTakeAColumnAWeek()
+        Using Start()
+            Boxes.Handle("PrintOptions", Sub(f)
+                                             Forms.FilterJBPLM.ColumnsWeekly = True
+                                             DirectCast(f, PrintOptions).CmdOkay.PerformClick()
+                                         End Sub)
+            DatefromKeys = -1
+            Dates("01/06/2025", "20/06/2025") : Options("FilterJBPLM", "") : Tick("WGN")
+            Dim Sheet = Run(Forms.Main_Form.MnuCategoryPLM).Worksheet(1)
+            Assert.Equal({"07/06", "14/06", "20/06", "Year to Date"}, {"C", "D", "E", "F"}.Select(Function(C) RowOf(Sheet, "Account").Cell(C).GetString()))
+            Assert.Equal({-13778D, 0D, 0D, -13778D}, Figures(Sheet, "Surplus/Deficit", "C", "D", "E", "F"))
+        End Using
+    End Sub
+
     ''' <summary>Answers the month range dialog: months counted from April, in the year ending March 2026 unless told.</summary>
     Private Sub Months(FromMonth As Integer, ToMonth As Integer, Optional YearEnding As Integer = 2026)
         Boxes.Handle("DateRangeMth", Sub(f)
