@@ -390,6 +390,8 @@ Partial Module ReportJBPLM
             ' Lets the progress bar repaint during a long loop.
             Application.DoEvents()
         Next
+        ' With no records read, the "Reading ......" window was never closed above.
+        If RecCount = 0 Then ReadingDBase.Close()
 
         If ProgressShowing Then
             Progress.Hide()

@@ -721,9 +721,12 @@ TryjUST123PLM:
                 End While
 
             Catch ex As Exception
-                sX = "No Category transactions found"
+                sX = "Error while reading Category transactions: " & vbNewLine
+                sX += InterpretMYOBException(ex)
                 iMsgR = MsgBox(sX)
+                ReadingDBase.Close()
                 Okay = False
+                MainWrapup()
                 Exit Sub
             End Try
 
