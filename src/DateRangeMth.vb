@@ -79,7 +79,8 @@ Friend Class DateRangeMth
                 kYear = iYear
                 If kMth >= 1 And kMth <= LastMth Then
                     kYear = iYear
-                    If FirstMonth = 1 And jMth > kMth Then
+                    ' A start month after the end month in the same year wraps into the year before.
+                    If jYear = kYear And jMth > kMth Then
                         jYear = jYear - 1
                     End If
                 Else
@@ -148,7 +149,7 @@ Friend Class DateRangeMth
         If ExitOkay Then
 
             ' February's length follows kYear, the end date's year, and that length is used again
-            ' for the financial year's end.
+            ' for the end of the AnyTwelveMonths year.
             If (kYear Mod 4) = 0 Then
                 MthDays(2) = 29
             Else
@@ -240,7 +241,8 @@ Friend Class DateRangeMth
             S3 = CStr(N)
 
             If Len(S3) = 1 Then S3 = "0" & S3
-            S1 = CStr(MthDays(N))
+            ' The month's length in iYear, the year the financial year ends in.
+            S1 = CStr(Date.DaysInMonth(iYear, N))
 
             If WinDateFormat = "DMY" Then
                 EndFinancialYear = S1 & "/" & S3 & "/" & Syear
@@ -334,6 +336,9 @@ Friend Class DateRangeMth
             If iNbr < 0 Then
                 iNbr = iNbr + 12
             End If
+            ' In AnyTwelveMonths mode the To list starts at the From month set above.
+            If AnyTwelveMonths <> 0 Then iNbr = iNbr - FromMth.SelectedIndex
+            If iNbr < 0 Then iNbr = iNbr + 12
             If OnlyFromNeeded = 0 Then ToMth.Text = CStr(ToMth.Items.Item(iNbr))
         Else
             If OnlyFromNeeded = 0 Then ToMth.Text = ToMth.Items.Item(0)

@@ -126,7 +126,7 @@ Public Class FilterReportFile
     End Sub
     Private Sub CmdDescrFile_Click(sender As System.Object, e As System.EventArgs) Handles CmdCodeFile.Click
 
-        TargetType = "EXCEL"
+        TargetPath = ReportCodePath : TargetFile = ReportCodeName : TargetType = "EXCEL"
         LblCodeFile.Text = ReportCodeName
 
         FilePath.Text = "Report Code File" : FilePath.ChgFile_Click(Nothing, New System.EventArgs())
@@ -168,7 +168,7 @@ Public Class FilterReportFile
     End Sub
     Private Sub FilterSchedule_KeyDown(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim KeyCode As Integer = eventArgs.KeyCode
-        If KeyCode = System.Windows.Forms.Keys.Escape Then Me.Close()
+        If KeyCode = System.Windows.Forms.Keys.Escape Then ExitOkay = False : Me.Close()
         If KeyCode = System.Windows.Forms.Keys.F1 Then
             OneReport.AssignHelpID(HelpContextID)
             HtmlHelp(0, HelpFileName, 15, HelpContextID)

@@ -363,6 +363,52 @@ Public Class Tier3Tests
         Assert.Equal({"2024-01-31", "2024-02-29"}, {Before, After})
     End Sub
 
+    ''' <summary>
+    ''' In twelve-month mode the To list starts at the From month; a range from March to February
+    ''' starts in the year before the one it ends in.
+    ''' </summary>
+    <Theory>
+    <InlineData(11, 11, "01/03/2025", "28/02/2026")>
+    <InlineData(9, 2, "01/01/2026", "31/03/2026")>
+    <InlineData(6, 5, "01/10/2025", "31/03/2026")>
+    Public Sub TwelveMonthRangesRunForwards(FromMonth As Integer, ToMonth As Integer, FromDate As String, ToDate As String)
+        Using Boxes As New Dialogs
+            Assert.True(Connect("Kowhai Community Trust", "kowhai"))
+        End Using
+        AnyTwelveMonths = 1
+        Using Boxes = AnswerTheStatementsDialogs(FromMonth, ToMonth)
+            Forms.DateRangeMth.ShowDialog()
+        End Using
+        AnyTwelveMonths = 0
+        Assert.True(ExitOkay)
+        Assert.Equal({FromDate, ToDate}, {Forms.DateRangeMth.FromDateX, Forms.DateRangeMth.ToDateX})
+    End Sub
+
+    ''' <summary>
+    ''' The report file dialog: the code file button offers the code file, not the map file just
+    ''' chosen, and Esc stops the statement although its months were accepted.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCodeFileButtonOffersTheCodeFileAndEscStopsTheStatement()
+        Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
+        ReportFinPerfPath = Folder : ReportFinPerfName = "SFPER.XLSX"
+        Using Boxes = AnswerTheStatementsDialogs(0, 11)
+            Boxes.Handle("DialogForm", Sub(F) CType(F.AcceptButton, Button).PerformClick())
+            Boxes.Handle("FilterReportFile", Sub(F)
+                                                 Press(F, "CmdMapFile")
+                                                 ' A tick sees the file dialog closed before the next button shows it again.
+                                                 For I = 1 To 4 : Threading.Thread.Sleep(60) : Application.DoEvents() : Next
+                                                 Press(F, "CmdCodeFile")
+                                                 GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {New KeyEventArgs(Keys.Escape)})
+                                             End Sub)
+            ClickMenu("MnuRptFinPerf_Click")
+            Assert.False(Boxes.Said("An Excel file has been created"))
+        End Using
+        Assert.Equal({BesideTheProgram, "NFP-Report-Codes-Tier3.xlsx"}, {ReportCodePath, ReportCodeName})
+        Assert.Equal({Folder, "MAP.XLSX"}, {MapFileTier3Path, MapFileTier3Name})
+        Assert.False(File.Exists(Folder & "SFPER.XLSX"))
+    End Sub
+
     ''' <summary>Gives accounts of the map file other codes in one code column (E to H), as a user edits the map.</summary>
     Private Shared Sub SetMapCodes(MapFile As String, Column As String, Codes As Dictionary(Of String, String))
         Using Book As New XLWorkbook(MapFile)
