@@ -149,8 +149,8 @@ Friend Class Preferences
         Source.Items.Add("MYOB Business file")
 		Source.Text = Source.Items.Item(0)
 		
-		' Setting CmbTier.Text fires SelectedIndexChanged, which resets TierLevel from the text.
-		' The saved value is put back afterwards, so a stored 4 is not lost to item 0.
+		' Setting CmbTier.Text fires SelectedIndexChanged, which leaves TierLevel as it is; the
+		' saved value is put back afterwards all the same.
 		N = TierLevel
 		CmbTier.Items.Clear()
 		CmbTier.Items.Add("Tier Level 3")
@@ -198,27 +198,30 @@ Friend Class Preferences
 	End Sub
 	
 	''' <summary>
-	''' This writes TierLevel as soon as the selection changes, before OK or Cancel, and keeps the
-	''' stored ReportOutputType rather than the current output choice.
+	''' This relabels the template entry for the chosen tier and keeps the current output choice;
+	''' TierLevel is written only by OK.
 	''' </summary>
 	Private Sub CmbTier_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmbTier.SelectedIndexChanged
+        Dim Tier As Short
+        Dim OutputType As String
 		
         If CmbTier.Text.Contains("3") Then
-            TierLevel = 3
+            Tier = 3
         Else
-            TierLevel = 4
+            Tier = 4
         End If
+        If CmbOutput.Text.Contains("Alone") Then OutputType = "StandAlone" Else OutputType = "Template"
 
 		CmbOutput.Items.Clear()
 		CmbOutput.Items.Add("Stand Alone Excel file")
-        If TierLevel = 3 Then
+        If Tier = 3 Then
             CmbOutput.Items.Add("Tier 3 Template file")
         Else
             CmbOutput.Items.Add("Tier 4 Template file")
         End If
 		CmbOutput.Text = CmbOutput.Items.Item(0)
 		
-		Select Case ReportOutputType
+		Select Case OutputType
 			Case "Template"
 				CmbOutput.Text = CmbOutput.Items.Item(1)
 		End Select

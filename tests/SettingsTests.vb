@@ -54,4 +54,22 @@ Public Class SettingsTests
         Assert.False(Main.RecPay.Visible Or Main.ResCom.Visible)
         Main.Hide()
     End Sub
+
+    ''' <summary>A tier changed in Preferences is kept by OK and not by Cancel.</summary>
+    <Theory>
+    <InlineData("Command1", 3)>
+    <InlineData("Exit_Renamed", 4)>
+    Public Sub ATierChangedInPreferencesIsKeptOnlyByOK(Button As String, Tier As Short)
+        TierLevel = 3 : ReportOutputType = "StandAlone"
+        Using Boxes As New Dialogs
+            Boxes.Handle("Preferences", Sub(F)
+                                            CType(Find(F, "CmbTier"), System.Windows.Forms.ComboBox).SelectedIndex = 1
+                                            Press(F, Button)
+                                        End Sub)
+            ClickMenu("MnuPrefs_Click")
+        End Using
+        Assert.Equal(Tier, TierLevel)
+        Assert.Equal("StandAlone", ReportOutputType)
+        TierLevel = 3
+    End Sub
 End Class
