@@ -138,6 +138,14 @@ Friend Module Program
         Return Boxes
     End Function
 
+    ''' <summary>Runs a statement from its menu handler, its dialogs answered, and checks that it wrote its file.</summary>
+    Public Sub WriteStatement(Handler As String, Optional FromMonth As Integer = 0, Optional ToMonth As Integer = 11)
+        Using Boxes = AnswerTheStatementsDialogs(FromMonth, ToMonth)
+            ClickMenu(Handler)
+            Assert.True(Boxes.Said("An Excel file has been created"))
+        End Using
+    End Sub
+
     ''' <summary>The main form's handler of a menu item, as a click on it runs it.</summary>
     Public Sub ClickMenu(Handler As String)
         GetType(Main_Form).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).Invoke(Forms.Main_Form, {Nothing, EventArgs.Empty})

@@ -15,10 +15,7 @@ Public Class Tier3Tests
     Public Sub ServicePerformanceWritesTheOutputsOfTheYear()
         Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportServPerfPath = Folder : ReportServPerfName = "SSP.XLSX"
-        Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            ClickMenu("MnuRprServPerf3_Click")
-            Assert.True(Boxes.Said("An Excel file has been created"))
-        End Using
+        WriteStatement("MnuRprServPerf3_Click")
 
         Dim Rows = ReadStatement(Folder & "SSP.XLSX")
         Assert.Equal({98093D, 104015D}, Rows("Outputs provided by the entity"))
@@ -33,10 +30,7 @@ Public Class Tier3Tests
     Public Sub FinancialPerformanceWritesRevenueExpensesAndTheSurplus()
         Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportFinPerfPath = Folder : ReportFinPerfName = "SFPER.XLSX"
-        Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            ClickMenu("MnuRptFinPerf_Click")
-            Assert.True(Boxes.Said("An Excel file has been created"))
-        End Using
+        WriteStatement("MnuRptFinPerf_Click")
 
         Dim Rows = ReadStatement(Folder & "SFPER.XLSX")
         Assert.Equal({11931D, 11725D}, Rows("Donations, fundraising and other similar revenue"))
@@ -56,10 +50,7 @@ Public Class Tier3Tests
     Public Sub FinancialPositionClosesOnNetAssetsWithoutNonCurrentLiabilities()
         Dim Folder = SetUpTier(3, "Harbourside Animal Rescue", "rescue")
         ReportFinPosnPath = Folder : ReportFinPosnName = "SFPOS.XLSX"
-        Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            ClickMenu("MnuRptFinPos_Click")
-            Assert.True(Boxes.Said("An Excel file has been created"))
-        End Using
+        WriteStatement("MnuRptFinPos_Click")
 
         Dim Rows = ReadStatement(Folder & "SFPOS.XLSX")
         Assert.Equal({66576D, 50199D}, Rows("Bank accounts and cash"))
@@ -79,10 +70,7 @@ Public Class Tier3Tests
         Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportCFLowPath = Folder : ReportCFLowName = "SCF.XLSX"
         IncludeDetails = True
-        Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            ClickMenu("MnuRptCashFlow_Click")
-            Assert.True(Boxes.Said("An Excel file has been created"))
-        End Using
+        WriteStatement("MnuRptCashFlow_Click")
 
         Dim Rows = ReadStatement(Folder & "SCF.XLSX")
         Assert.Equal({85294D, 81555D}, Rows("Receipts from providing goods or services"))
@@ -113,10 +101,7 @@ Public Class Tier3Tests
         End Using
         ReportOutputType = "Template"
         ReportFinPerfPath = Folder : ReportFinPerfName = "TEMPLATE.XLSX"
-        Using Boxes = AnswerTheStatementsDialogs(0, 5)
-            ClickMenu("MnuRptFinPerf_Click")
-            Assert.True(Boxes.Said("An Excel file has been created"))
-        End Using
+        WriteStatement("MnuRptFinPerf_Click", 0, 5)
 
         Using Book As New XLWorkbook(Folder & "TEMPLATE.XLSX")
             Dim Sheet = Book.Worksheet("SFPER")

@@ -20,10 +20,7 @@ Public Class Tier4Tests
         Dim Folder = SetUpTier(4, "Kowhai Community Trust", "kowhai")
         BalSheetAcCode = Nothing : BalSheetBalanceThisYear = Nothing : BalSheetBalanceLastYear = Nothing
         ReportRecPayPath = Folder : ReportRecPayName = "RP.XLSX"
-        Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            ClickMenu("MnuRptRecPay_Click")
-            Assert.True(Boxes.Said("An Excel file has been created"))
-        End Using
+        WriteStatement("MnuRptRecPay_Click")
 
         Dim Rows = ReadStatement(Folder & "RP.XLSX")
         Assert.Equal({74248D, 60650D}, Rows("Balances at the start of the period"))
@@ -44,10 +41,7 @@ Public Class Tier4Tests
         Dim Folder = SetUpTier(4, "Kowhai Community Trust", "kowhai")
         ReportAmountLastYear = {0D, 999D, 999D, 999D, 999D, 999D}
         ReportResComPath = Folder : ReportResComName = "RC.XLSX"
-        Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            ClickMenu("MnuRptResCom_Click")
-            Assert.True(Boxes.Said("An Excel file has been created"))
-        End Using
+        WriteStatement("MnuRptResCom_Click")
 
         Dim Rows = ReadStatement(Folder & "RC.XLSX")
         Assert.Equal({26404.65D, 20408.25D}, Rows("Cheque accounts"))
