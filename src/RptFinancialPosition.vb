@@ -1122,7 +1122,7 @@ SkipAcct:
                 ' A cancelled heading jumps past the column widths and column titles; only the
                 ' pane freeze still runs.
                 If AllCommonStuff.PrtCancelled <> 0 Then
-                    GoTo AntiBull
+                    GoTo FreezeThePanes
                 End If
 
             End If
@@ -1168,7 +1168,7 @@ SkipAcct:
                 DrawExcelLine()
             End If
 
-AntiBull:
+FreezeThePanes:
             Try
                 ' Freezing panes with column A of the first data row selected keeps the heading
                 ' and column titles visible while scrolling. Select fails if the sheet isn't
