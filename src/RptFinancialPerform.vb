@@ -568,7 +568,7 @@ LoopForPrintDetail:
             If Okay Then
                 ReportHeading(ShowPrtDialog, NeedHdg, NewPage, HdgText, HdgTabs, MergeCols, NoDateStamp, TotLines, PrnCopies, PrtCancelled)
                 ' A cancelled heading jumps past the column titles straight to the pane freeze.
-                If PrtCancelled Then GoTo LoopPrtReset
+                If PrtCancelled Then GoTo FreezeThePanes
             End If
             XLWS.Range(XLWS.Cells(XLRow, DescrCol), XLWS.Cells(XLRow, DescrCol)).ColumnWidth = 50
             XLWS.Range(XLWS.Cells(XLRow, AmountThisYrCol), XLWS.Cells(XLRow, sRightCol)).ColumnWidth = 12
@@ -586,7 +586,7 @@ LoopForPrintDetail:
                 XLWS.Range(XLWS.Cells(XLRow - 1, "A"), XLWS.Cells(XLRow - 1, sRightCol)).Borders(XlBordersIndex.xlEdgeBottom).LineStyle = XlLineStyle.xlContinuous
             End If
 
-LoopPrtReset:
+FreezeThePanes:
             ' A failed pane freeze is ignored so the report still finishes.
             Try
                 XLWS.Range(XLWS.Cells(XLRow, "A"), XLWS.Cells(XLRow, "A")).Select()
