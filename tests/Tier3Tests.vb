@@ -378,7 +378,7 @@ Public Class Tier3Tests
         Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportFinPerfPath = Folder : ReportFinPerfName = "SFPER.XLSX"
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            Boxes.Handle("DialogForm", Sub(F) CType(F.AcceptButton, Button).PerformClick())
+            Boxes.Handle("DialogForm", Sub(F) F.AcceptButton.PerformClick())
             Boxes.Handle("FilterReportFile", Sub(F)
                                                  Press(F, "CmdMapFile")
                                                  ' A tick sees the file dialog closed before the next button shows it again.
