@@ -1,5 +1,5 @@
 ' Stand-in for the MYOB AccountRight API SDK: the contracts (records) the API hands back, with the
-' members the program reads. Filled by the stand-in API server (Communication/LocalApiServer.vb).
+' members the program reads. Filled by the stand-in API server (LocalApiServer.vb).
 Namespace MYOB.AccountRight.SDK.Contracts
 
     ''' <summary>A company file the API can open; Uri ends with the file's Id.</summary>
