@@ -639,7 +639,7 @@ NextJnlLine:
         End If
 
         RptLines = LSLines
-        PrnOrient = 2
+        PrnOrient = ePrtOrient.Landscape
 
         sX = "ABCDEFGHIJKLMNO"
         NextCol = 1

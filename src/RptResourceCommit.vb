@@ -241,7 +241,7 @@ NextAcct:
 
         RptLines = LSLines
 
-        PrnOrient = 2
+        PrnOrient = ePrtOrient.Landscape
 
         'Define excel columns
         sX = "ABCDEFGHIJKLMNO"

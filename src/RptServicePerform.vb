@@ -238,7 +238,7 @@ Module RptServicePerform
             End If
         End If
         RptLines = LSLines
-        PrnOrient = 2                              'Landscape
+        PrnOrient = ePrtOrient.Landscape
         sX = "ABCDEFGHIJKLMNO"                     'table of column identifiers for Excel
         NextCol = 1                                'first column will be [A], 2nd will be [B], etc
 
