@@ -704,7 +704,7 @@ NextJnlLine:
 
             OpenExcelFile(XLAPP, XLWB, XLWS, "P")
 
-            XLWS.PageSetup.Orientation = 1
+            XLWS.PageSetup.Orientation = Microsoft.Office.Interop.Excel.XlPageOrientation.xlPortrait
             XLWS.PageSetup.Zoom = 80
             XLWS.PageSetup.FitToPagesWide = 1
 
