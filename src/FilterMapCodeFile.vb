@@ -48,7 +48,7 @@ Public Class FilterMapCodeFile
         End If
         If e.KeyCode = Keys.F1 Then
             CharityReports.OneReport.AssignHelpID(HelpContextID)
-            HtmlHelp(0, HelpFileName, 15, HelpContextID)
+            HtmlHelp(0, HelpFileName, HH_HELP_CONTEXT, HelpContextID)
         End If
     End Sub
 End Class

@@ -171,7 +171,7 @@ Public Class FilterReportFile
         If KeyCode = System.Windows.Forms.Keys.Escape Then ExitOkay = False : Me.Close()
         If KeyCode = System.Windows.Forms.Keys.F1 Then
             OneReport.AssignHelpID(HelpContextID)
-            HtmlHelp(0, HelpFileName, 15, HelpContextID)
+            HtmlHelp(0, HelpFileName, HH_HELP_CONTEXT, HelpContextID)
         End If
     End Sub
 

@@ -68,11 +68,10 @@ Public Class Main_Form
         End Try
         HelpContextID = 1000
 
-        ' Without an ini file, help opens at context 900 on startup. 15 is the HtmlHelp context
-        ' command, the same command passed as hh_help_context below.
+        ' Without an ini file, help opens at context 900 on startup.
         If NoIniFile <> 0 Then
             HelpContextID = 900
-            HtmlHelp(0, HelpFileName, 15, HelpContextID)
+            HtmlHelp(0, HelpFileName, HH_HELP_CONTEXT, HelpContextID)
         End If
 
         N = PrintLastYear
