@@ -18,7 +18,7 @@ Public Class Main_Form
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         If KeyAscii > 0 Then
             Select Case KeyAscii
-                Case 27 : Me.Close()
+                Case Keys.Escape : Me.Close()
             End Select
         End If
         eventArgs.KeyChar = Chr(KeyAscii)
