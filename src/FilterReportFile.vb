@@ -153,7 +153,7 @@ Public Class FilterReportFile
             sTxt = "Please complete (or create) all three file names." & Chr(13) & Chr(10)
             sTxt = sTxt & "   If you are starting the process, use 'Maintenance' to create the files"
             ' N is reused to hold the MsgBox result. Its value as a flag is no longer needed.
-            N = MsgBox(sTxt, 0, "File Names")
+            N = MsgBox(sTxt, vbOKOnly, "File Names")
         Else
             OutputFilePath = ReportOutputPath : OutputFileName = ReportOutputName
             PrintOptions.ShowDialog()
