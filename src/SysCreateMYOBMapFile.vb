@@ -839,7 +839,7 @@ Module SysCreateMYOBMapFile
         Progress.Text = "Reading the Map Codes ..."
 
         ' Only the first worksheet is read.
-        XLWS = CType(XLWB.Worksheets(SheetNbr), Microsoft.Office.Interop.Excel.Worksheet)
+        XLWS = XLWB.Worksheets(SheetNbr)
         ' The last cell of the used range can lie below the real data. The blank rows it adds are
         ' skipped because column A is empty.
         LastRow = XLWS.Cells.SpecialCells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeLastCell).Row
@@ -891,7 +891,7 @@ Module SysCreateMYOBMapFile
 
             'Progress bar
             RecCount += 1
-            Progress.PBar.Value = CInt(RecCount)
+            Progress.PBar.Value = RecCount
             Application.DoEvents()
         Next RowNbr
 
@@ -973,7 +973,7 @@ Module SysCreateMYOBMapFile
 
         Progress.Text = "Reading the Map File ..."
 
-        XLWS = CType(XLWB.Worksheets(SheetNbr), Microsoft.Office.Interop.Excel.Worksheet)
+        XLWS = XLWB.Worksheets(SheetNbr)
         LastRow = XLWS.Cells.SpecialCells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeLastCell).Row
 
         Started = 0
@@ -1062,7 +1062,7 @@ Module SysCreateMYOBMapFile
 
             'Progress bar
             RecCount += 1
-            Progress.PBar.Value = CInt(RecCount)
+            Progress.PBar.Value = RecCount
             Application.DoEvents()
         Next RowNbr
 
