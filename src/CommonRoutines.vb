@@ -804,7 +804,7 @@ Module CommonRoutines
         ReDim AryJnlAmountThisYear(MaxJnlSub), AryJnlAmountLastYear(MaxJnlSub), AryJnlSource(MaxJnlSub)
         ReDim AryJnlBankPosting(MaxJnlSub), AryJnlYear(MaxJnlSub)
 
-        Dim JnlRunningNumber As Short = 0
+        Dim LinePassedFilters As Short = 0
         Dim RecNbr As Short = 0
 
         ReadingDBase.Msg.Text = "Requesting transactions ..." : ReadingDBase.Show()
@@ -898,7 +898,7 @@ Module CommonRoutines
 
                     If Okay Then
 
-                        JnlRunningNumber = -1
+                        LinePassedFilters = -1
                         XAmt = JnlTrn.Lines.ElementAtOrDefault(JnlRecNbr).Amount
                         ' Debits stay positive and credits become negative, so the amounts in a
                         ' journal sum to zero.
@@ -955,7 +955,7 @@ Module CommonRoutines
         If EscapeKeyPressed Then Exit Sub
         ' Okay ends True when at least one line passed the account filters, whether or not that
         ' line was stored.
-        If JnlRunningNumber <> 0 Then Okay = True Else Okay = False
+        If LinePassedFilters <> 0 Then Okay = True Else Okay = False
 
     End Sub
 
