@@ -44,14 +44,14 @@ Partial Class Main_Form
     Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
     Friend WithEvents FinPerf As System.Windows.Forms.Button
-    Friend WithEvents AnalyseProfit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TierThreeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ServPerf As System.Windows.Forms.Button
     Friend WithEvents ResCom As System.Windows.Forms.Button
     Friend WithEvents RecPay As System.Windows.Forms.Button
     Friend WithEvents CFlow As System.Windows.Forms.Button
     Friend WithEvents FinPos As System.Windows.Forms.Button
     Public WithEvents LblTier3 As System.Windows.Forms.Label
-    Friend WithEvents MnuRprServPerf3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MnuRptServPerf3 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MnuRptFinPerf As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MnuRptFinPos As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TierFourToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -108,8 +108,8 @@ Partial Class Main_Form
         Me.MnuFile = New System.Windows.Forms.ToolStripMenuItem()
         Me.MnuFileOpen = New System.Windows.Forms.ToolStripMenuItem()
         Me.MnuReports = New System.Windows.Forms.ToolStripMenuItem()
-        Me.AnalyseProfit = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MnuRprServPerf3 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.TierThreeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MnuRptServPerf3 = New System.Windows.Forms.ToolStripMenuItem()
         Me.MnuRptFinPerf = New System.Windows.Forms.ToolStripMenuItem()
         Me.MnuRptFinPos = New System.Windows.Forms.ToolStripMenuItem()
         Me.MnuRptCashFlow = New System.Windows.Forms.ToolStripMenuItem()
@@ -414,23 +414,23 @@ Partial Class Main_Form
         '
         'MnuReports
         '
-        Me.MnuReports.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AnalyseProfit, Me.TierFourToolStripMenuItem, Me.OtherReportsToolStripMenuItem})
+        Me.MnuReports.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.TierThreeToolStripMenuItem, Me.TierFourToolStripMenuItem, Me.OtherReportsToolStripMenuItem})
         Me.MnuReports.Name = "MnuReports"
         Me.MnuReports.Size = New System.Drawing.Size(59, 20)
         Me.MnuReports.Text = "Reports"
         '
-        'AnalyseProfit
+        'TierThreeToolStripMenuItem
         '
-        Me.AnalyseProfit.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MnuRprServPerf3, Me.MnuRptFinPerf, Me.MnuRptFinPos, Me.MnuRptCashFlow})
-        Me.AnalyseProfit.Name = "AnalyseProfit"
-        Me.AnalyseProfit.Size = New System.Drawing.Size(180, 22)
-        Me.AnalyseProfit.Text = "Tier Three"
+        Me.TierThreeToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MnuRptServPerf3, Me.MnuRptFinPerf, Me.MnuRptFinPos, Me.MnuRptCashFlow})
+        Me.TierThreeToolStripMenuItem.Name = "TierThreeToolStripMenuItem"
+        Me.TierThreeToolStripMenuItem.Size = New System.Drawing.Size(180, 22)
+        Me.TierThreeToolStripMenuItem.Text = "Tier Three"
         '
-        'MnuRprServPerf3
+        'MnuRptServPerf3
         '
-        Me.MnuRprServPerf3.Name = "MnuRprServPerf3"
-        Me.MnuRprServPerf3.Size = New System.Drawing.Size(192, 22)
-        Me.MnuRprServPerf3.Text = "Service Performance"
+        Me.MnuRptServPerf3.Name = "MnuRptServPerf3"
+        Me.MnuRptServPerf3.Size = New System.Drawing.Size(192, 22)
+        Me.MnuRptServPerf3.Text = "Service Performance"
         '
         'MnuRptFinPerf
         '
