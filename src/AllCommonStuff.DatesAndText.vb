@@ -398,7 +398,7 @@ Pt1:
     End Function
     Public Function LeftofTab(ByRef FmtStr As String) As String
         LeftofTab = ""
-        N = InStr(FmtStr, Chr(9))
+        N = InStr(FmtStr, vbTab)
         ' FmtStr is cut to the text before the first tab, and becomes empty when there is no tab.
         If N > 0 Then
             FmtStr = Left(FmtStr, N - 1)
