@@ -6,7 +6,6 @@ Imports System.Runtime.InteropServices
 Partial Module AllCommonStuff
 
     Public Sub SetDatesForODBC(ByRef sFromDate As String, ByRef sToDate As String, ByRef sODBCStartDate As String, ByRef sODBCFromDate As String, ByRef sODBCToDate As String, ByRef sFromYMD As String, ByRef sToYMD As String, ByRef sStartFY As String, ByRef sEndFY As String, ByRef sStartYMD As String, ByRef sEndYMD As String, ByRef ReportDate As String)
-        Dim R As Short
         Dim SmthDays, SrcDate, SAPIToDate As String
         If WinDateFormat = "DMY" Then
             sX = sFromDate
@@ -45,16 +44,14 @@ Partial Module AllCommonStuff
             ' MthDays. For example, an end of 30/06/2004 gives 20040630 when MthDays(6) is 30.
             sStartYMD = VB.Mid(sStartFY, 7) & VB.Mid(sStartFY, 4, 2) & "01"
             iMth = Val(VB.Mid(sEndFY, 4, 2))
-            R = MthDays(iMth)
-            SmthDays = R
+            SmthDays = MthDays(iMth)
             sEndYMD = VB.Mid(sEndFY, 7) & VB.Mid(sEndFY, 4, 2) & SmthDays
         Else
             sFromYMD = VB.Mid(sFromDate, 7) & VB.Mid(sFromDate, 1, 2) & VB.Mid(sFromDate, 4, 2)
             sToYMD = VB.Mid(sToDate, 7) & VB.Mid(sToDate, 1, 2) & VB.Mid(sToDate, 4, 2)
             sStartYMD = VB.Mid(sStartFY, 7) & VB.Mid(sStartFY, 1, 2) & "01"
             iMth = Val(VB.Mid(sEndFY, 1, 2))
-            R = MthDays(iMth)
-            SmthDays = R
+            SmthDays = MthDays(iMth)
             sEndYMD = VB.Mid(sEndFY, 7) & VB.Mid(sEndFY, 1, 2) & SmthDays
         End If
         ' Counts the from month's position in the financial year, 1-based. For example, a year

@@ -496,19 +496,16 @@ L0:
 
     End Sub
     Public Sub ResetENDDates(ByRef sEndFY As String, ByRef sEndYMD As String)
-        Dim iDD As Short
         Dim sDD As String
         If WinDateFormat = "DMY" Then
             iMth = Val(Mid(sEndFY, 4, 2))
             ' The day is replaced by the month's last day from MthDays. For DMY "15/06/2024" with
             ' MthDays(6) = 30 this gives "20240630".
-            iDD = MthDays(iMth)
-            sDD = iDD
+            sDD = MthDays(iMth)
             sEndYMD = Mid(sEndFY, 7) & Mid(sEndFY, 4, 2) & sDD
         Else
             iMth = Val(Mid(sEndFY, 1, 2))
-            iDD = MthDays(iMth)
-            sDD = iDD
+            sDD = MthDays(iMth)
             sEndYMD = Mid(sEndFY, 7) & Mid(sEndFY, 1, 2) & sDD
         End If
 
