@@ -4,7 +4,6 @@ Partial Module AllCommonStuff
         Dim OutputDir As String = ""
         Dim iPos As Short
         Dim PathAndFile As String = ""
-        Dim PathOnly As String = ""
         Dim sFullFile As String = ""
         iRslt = 0
         sX = "Please ensure that the file you select is not open at present (eg in Excel)" & vbCrLf
@@ -15,8 +14,7 @@ Partial Module AllCommonStuff
         End If
 
         If NewOutPath <> "" Then
-            PathOnly = NewOutPath
-            If My.Computer.FileSystem.DirectoryExists(PathOnly) Then
+            If My.Computer.FileSystem.DirectoryExists(NewOutPath) Then
                 OutputDir = NewOutPath
                 OneReport.CDLSave.InitialDirectory = NewOutPath
             Else
