@@ -181,8 +181,6 @@ Partial Module ReportJBPLM
         sLastAcType = ""
         sSelectedJob = ""
 
-TryjUST123PLM:
-
         sLastAcType = ""
 
         ' Totals are cleared before the dialogs and again at every job change. Per-job figures
