@@ -375,7 +375,7 @@ Partial Module ReportJBPLM
 
         ' One Short flag per account marks parent headings already emitted for the current job. It
         ' is cleared whenever a new job starts, so every job repeats its own headings.
-        Dim CrtDebit(TotAcSub) As Short
+        Dim HeadingQueued(TotAcSub) As Short
 
         'READ LOADING FACTORS
         If (RptNo = "JBPLS" Or RptNo = "CTPLS") And UseLoading Then
@@ -1261,7 +1261,7 @@ SkipPrt:
                         ' The heading flags are cleared so the new job repeats its own parent
                         ' headings.
                         For I = 1 To TotAcSub
-                            CrtDebit(I) = 0
+                            HeadingQueued(I) = 0
                         Next
                         sLastAcType = ""
 
@@ -1359,16 +1359,15 @@ LoopBack:
 
                 For I = 1 To TotAcSub
                     If AcCode(I) = CrtAcParentCode Then
-                        If CrtDebit(I) = 0 Then
+                        If HeadingQueued(I) = 0 Then
                             J = AcLevel(I)
                             HeadingCode(J) = AcCode(I)
                             HeadingName(J) = AcName(I)
                             HeadingNeeded(J) = True
                             AcSub = ParentAcSub
-                            ' CrtDebit is a per-job "heading already queued" flag here, not an
-                            ' amount. When an ancestor is already flagged, its own ancestors were
+                            ' When an ancestor is already flagged, its own ancestors were
                             ' queued with it, so the walk stops there.
-                            CrtDebit(I) = True
+                            HeadingQueued(I) = True
                             If J <> 1 Then
                                 K = I
                                 GoTo LoopBack
