@@ -324,7 +324,7 @@ Friend Class DateRangeMth
         sX = CStr(FromMth.Items.Item(1))
 
         If FirstMthIndex > 0 Then
-            FromMth.Text = FromMth.Items.Item(CInt(FirstMthIndex))
+            FromMth.Text = FromMth.Items.Item(FirstMthIndex)
         Else
             FromMth.Text = FromMth.Items.Item(0)
         End If

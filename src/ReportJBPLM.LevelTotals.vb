@@ -63,7 +63,7 @@ Partial Module ReportJBPLM
             ' it and then wrap past 12. For example, FstMthPd 7 puts months 7 to 12 in columns 1
             ' to 6 and months 1 to 6 in columns 7 to 12. A FstMthPd of 1 starts at 0 and reaches
             ' month 1 on the first step.
-            MthNbr = CShort(FstMthPd - 1)
+            MthNbr = FstMthPd - 1
             TotV = 0
             For iNbr = 1 To 12
                 TotV += PLMLevelTotal(CrtLevel, iNbr)
@@ -254,7 +254,7 @@ NextMonthForPrinting:
                 ' division throw, and a zero level total is left blank. For example, a total of
                 ' 2,500 against sales of 10,000 gives 25.
                 If LevelTotalPd(CrtLevel) <> 0 And TotV <> 0 Then
-                    Pcnt = System.Convert.ToDouble(LevelTotalPd(CrtLevel) / TotV * 100)
+                    Pcnt = LevelTotalPd(CrtLevel) / TotV * 100
                     FmtStr = LTrim(Str(Pcnt))
                     PreparePercent(FmtStr)
                     sMthPC = Space(6) & FmtStr
@@ -264,7 +264,7 @@ NextMonthForPrinting:
 
                 TotV = JobYtdSalesPLS(CrtJobSub)
                 If LevelTotalYtd(CrtLevel) <> 0 And TotV <> 0 Then
-                    Pcnt = System.Convert.ToDouble(LevelTotalYtd(CrtLevel) / TotV * 100)
+                    Pcnt = LevelTotalYtd(CrtLevel) / TotV * 100
                     FmtStr = LTrim(Str(Pcnt))
                     PreparePercent(FmtStr)
                     sYtdPC = Space(6) & FmtStr
@@ -275,7 +275,7 @@ NextMonthForPrinting:
                 If PrintLastYear Then
                 TotV = JobLastYearSalesPLS(CrtJobSub)
                 If LevelTotalLastYr(CrtLevel) <> 0 And TotV <> 0 Then
-                    Pcnt = System.Convert.ToDouble(LevelTotalLastYr(CrtLevel) / TotV * 100)
+                    Pcnt = LevelTotalLastYr(CrtLevel) / TotV * 100
                     FmtStr = LTrim(Str(Pcnt))
                     PreparePercent(FmtStr)
                     sYtdPC = Space(6) & FmtStr

@@ -1965,7 +1965,7 @@ NoPrintSinceLevelLow:
                 ' DoEvents keeps the progress bar and the Escape key responsive during long
                 ' writes.
                 If PrintToFile And OutputFileType = "EXCEL" Then
-                    Progress.PBar.Value = CInt(SortSub)
+                    Progress.PBar.Value = SortSub
                     System.Windows.Forms.Application.DoEvents()
                 End If
 
