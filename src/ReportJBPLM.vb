@@ -910,7 +910,7 @@ NoCategoryTrans:
             'Define column positions for printing or Excel
 
             RptLines = LSLines
-            PrnOrient = 2
+            PrnOrient = ePrtOrient.Landscape
             'Excel Column letter constants
             AcCodeCol = "A"
             AccountCol = "B"
@@ -1008,7 +1008,7 @@ NoCategoryTrans:
                 End If
             End If
             RptLines = PTLines
-            PrnOrient = 1
+            PrnOrient = ePrtOrient.Portrait
         End If
 
         'ERROR CHECK
