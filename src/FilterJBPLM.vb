@@ -178,15 +178,14 @@ Friend Class FilterJBPLM
     End Sub
 
     Private Sub FilterJBPLM_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' 27 is Escape and 112 is F1; KeyPreview lets the form see them before the focused
-        ' control.
-        If e.KeyCode = 27 Then
+        ' KeyPreview lets the form see Escape and F1 before the focused control.
+        If e.KeyCode = Keys.Escape Then
             AllCommonStuff.ExitOkay = False
             Me.Close()
         End If
-        If e.KeyCode = 112 Then
+        If e.KeyCode = Keys.F1 Then
             OneReport.AssignHelpID(HelpContextID)
-            HtmlHelp(0, AllCommonStuff.HelpFileName, 15, AllCommonStuff.HelpContextID)
+            HtmlHelp(0, AllCommonStuff.HelpFileName, HH_HELP_CONTEXT, AllCommonStuff.HelpContextID)
         End If
     End Sub
 

@@ -144,8 +144,8 @@ Friend Class FilterJBPLS
     End Sub
 
     Private Sub FilterJBPLS_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' 27 is Escape; KeyPreview lets the form see it before the focused control.
-        If e.KeyCode = 27 Then
+        ' KeyPreview lets the form see Escape before the focused control.
+        If e.KeyCode = Keys.Escape Then
             AllCommonStuff.ExitOkay = False
             Me.Close()
         End If

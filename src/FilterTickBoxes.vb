@@ -75,8 +75,8 @@ Friend Class FilterTickBoxes
 	End Sub
 
     Private Sub FilterTickBoxes_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' 27 is Escape; KeyPreview lets the form see it before the focused control.
-        If e.KeyCode = 27 Then
+        ' KeyPreview lets the form see Escape before the focused control.
+        If e.KeyCode = Keys.Escape Then
             AllCommonStuff.ExitOkay = False
             Showing = False
             Me.Close()
