@@ -312,8 +312,6 @@ ErrorHandler:
 
         ' The user ID defaults to Administrator, while the password may stay empty.
         If APIUserID = "" Then APIUserID = "Administrator"
-        APIUserID = APIUserID
-        APIPassword = APIPassword
         APICredentials = New CompanyFileCredentials(APIUserID, APIPassword)
 
         APIKey = "YOUR_API_KEY"

@@ -72,7 +72,6 @@ Friend Class FilterJBPLM
 
         ' Windows Vista Help call
         OneReport.AssignHelpID(1488)
-        HelpContextID = HelpContextID
 
     End Sub
 	

@@ -301,7 +301,6 @@ Partial Module ReportJBPLM
                 MainWrapup()
                 Exit Sub
             End If
-            CombineSubCodes = CombineSubCodes
             If UseLoadFactor = True Then
                 UseLoading = True
             Else
@@ -324,7 +323,6 @@ Partial Module ReportJBPLM
                 MainWrapup()
                 Exit Sub
             End If
-            CombineSubCodes = CombineSubCodes
             ColumnsWeekly = FilterJBPLM.ColumnsWeekly
             If IncludeLastYear <> 0 Then
                 PrintLastYear = True
@@ -851,7 +849,6 @@ NoCategoryTrans:
                         AddNewCombinedJob(sCrtJobCode, sCrtJobName)
                         JobSub = TotJobSub
                     End If
-                    sCrtJobCode = sCrtJobCode
                     AcSub = AryAcSub(iSub)
                     sCrtAcCode = AcCode(AcSub)
                     HeadingLine = 0
