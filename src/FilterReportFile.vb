@@ -150,7 +150,7 @@ Public Class FilterReportFile
         If MapFilePath = "" Or MapFileName = "" Then N = 1
         If ReportCodePath = "" Or ReportCodeName = "" Then N = 1
         If N = 1 Then
-            sTxt = "Please complete (or create) all three file names." & Chr(13) & Chr(10)
+            sTxt = "Please complete (or create) all three file names." & vbCrLf
             sTxt = sTxt & "   If you are starting the process, use 'Maintenance' to create the files"
             ' N is reused to hold the MsgBox result. Its value as a flag is no longer needed.
             N = MsgBox(sTxt, vbOKOnly, "File Names")

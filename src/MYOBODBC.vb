@@ -261,7 +261,7 @@ Module MYOBODBC
             Next
             AllCommonStuff.L = 1
             For AllCommonStuff.I = 1 To Len(AllCommonStuff.sX)
-                If Mid(AllCommonStuff.sX, AllCommonStuff.I, 1) = Chr(13) Or Mid(AllCommonStuff.sX, AllCommonStuff.I, 1) = Chr(10) Then
+                If Mid(AllCommonStuff.sX, AllCommonStuff.I, 1) = vbCr Or Mid(AllCommonStuff.sX, AllCommonStuff.I, 1) = vbLf Then
                     If AllCommonStuff.L = 6 Then
                         Exit For
                     End If
