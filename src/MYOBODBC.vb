@@ -181,9 +181,9 @@ Module MYOBODBC
         Dim CompanyFilePage As MYOB.AccountRight.SDK.Contracts.CompanyFile()
         Try
             CompanyFilePage = AllCommonStuff.APICompanyFileService.GetRange("?$expand=Subscription")
-            For Each iii As MYOB.AccountRight.SDK.Contracts.CompanyFile In CompanyFilePage
+            For Each ListedFile As MYOB.AccountRight.SDK.Contracts.CompanyFile In CompanyFilePage
 
-                AllCommonStuff.APIFile = iii
+                AllCommonStuff.APIFile = ListedFile
 
                 AllCommonStuff.sX2 = AllCommonStuff.APIFile.Id.ToString
                 If AllCommonStuff.sX2 = AllCommonStuff.APIFileUID Then ' found the Company File

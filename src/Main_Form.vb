@@ -399,7 +399,7 @@ Public Class Main_Form
         RptResourceCommit.ResourceComitt(RptNo)
     End Sub
 
-    Private Sub MnuRprServPerf3_Click(sender As Object, e As EventArgs) Handles MnuRptServPerf3.Click
+    Private Sub MnuRptServPerf3_Click(sender As Object, e As EventArgs) Handles MnuRptServPerf3.Click
         RptNo = "SERVPERF"
         SetThingsUP()
         If ExitOkay = False Then Exit Sub

@@ -232,12 +232,5 @@ Friend Class Preferences
     End Sub
 
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
-        Dim Tab As Short
-        Tab = TabControl1.SelectedIndex + 1
-        Dim ua As Boolean
-        Dim ub As Boolean
-        Dim uc As Boolean
-        Dim ud As Boolean
-        Dim ue As Boolean
     End Sub
 End Class

@@ -15,7 +15,7 @@ Public Class Tier3Tests
     Public Sub ServicePerformanceWritesTheOutputsOfTheYear()
         Dim Folder = SetUpTier(3, "Kowhai Community Trust", "kowhai")
         ReportServPerfPath = Folder : ReportServPerfName = "SSP.XLSX"
-        WriteStatement("MnuRprServPerf3_Click")
+        WriteStatement("MnuRptServPerf3_Click")
 
         Dim Rows = ReadStatement(Folder & "SSP.XLSX")
         Assert.Equal({98093D, 104015D}, Rows("Outputs provided by the entity"))
@@ -189,7 +189,7 @@ Public Class Tier3Tests
                                              CType(Find(F, "ToMth"), ComboBox).SelectedIndex = 11
                                              Press(F, "CmdOkay")
                                          End Sub)
-            ClickMenu("MnuRprServPerf3_Click")
+            ClickMenu("MnuRptServPerf3_Click")
         End Using
         Assert.True(FromShown)
         Using Book As New XLWorkbook(Folder & "SSP.XLSX")
@@ -203,7 +203,7 @@ Public Class Tier3Tests
     ''' template opened for it is closed again.
     ''' </summary>
     <Theory>
-    <InlineData("MnuRprServPerf3_Click", "SSP")>
+    <InlineData("MnuRptServPerf3_Click", "SSP")>
     <InlineData("MnuRptFinPerf_Click", "SFPER")>
     <InlineData("MnuRptFinPos_Click", "SFPOS")>
     <InlineData("MnuRptCashFlow_Click", "SCF")>
@@ -259,7 +259,7 @@ Public Class Tier3Tests
         ReportOutputType = "Template"
         ReportServPerfPath = Folder : ReportServPerfName = "TEMPLATE.XLSX"
         Using Boxes = AnswerTheStatementsDialogs(0, 11)
-            ClickMenu("MnuRprServPerf3_Click")
+            ClickMenu("MnuRptServPerf3_Click")
         End Using
         Using Book As New XLWorkbook(Folder & "TEMPLATE.XLSX")
             Dim Texts = Book.Worksheet("SSP").Column("B").CellsUsed().Select(Function(C) C.GetString()).ToList()
