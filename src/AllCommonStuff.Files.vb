@@ -101,10 +101,9 @@ Partial Module AllCommonStuff
     '     Error Handling Routine    (WIN AND DOS)
 
     Public Function GError(ByRef iErrNbr As Short) As String
-        Dim A As String
         Dim C As Short
         Dim nl As String
-        Dim Text1, Text2 As String
+        Dim Text1 As String
         GError = ""
         nl = vbCrLf ' New Line
         Text1 = ""
@@ -311,7 +310,6 @@ FEX:
         Dim Comma As Short   'found a comma
         Dim Chr As String
         Dim C As String
-        Const Comman = ";"
         N = 0
         fltr = 0
         nbr = 0
@@ -390,7 +388,6 @@ FEX:
         Dim Comma As Short   'found a comma
         Dim Chr As String
         Dim C As String
-        Const Comman = ";"
         N = 0
         fltr = 0
         nbr = 0
