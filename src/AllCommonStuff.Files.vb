@@ -469,12 +469,13 @@ FEX:
 
     Public Sub AddFileDateTime(ByRef sOldFile As String, ByRef sNewFile As String, ByRef sDataName As String)
         Dim D, DM, H, DL, sTime, sDay As String
-        sDay = FileDateTime(sOldFile)   'should return 08/06/2006 19:04:34
+        Dim Stamp As Date = FileDateTime(sOldFile)
+        sDay = Stamp   'should return 08/06/2006 19:04:34
 
         ' Mths must have an entry at index 12, since M is the month number 1 to 12 of the file's
         ' date stamp. Month and day are read from the date itself, whatever the short date format.
-        M = Month(FileDateTime(sOldFile))
-        DM = Mths(M) & Format(FileDateTime(sOldFile), "dd")
+        M = Month(Stamp)
+        DM = Mths(M) & Format(Stamp, "dd")
         D = InStr(sDay, " ")
         H = InStr(sDay, ":")
         ' Example: "08/06/2006 19:04:34" gives D = 11, H = 14, so DL = 2 and sTime = "1904";
