@@ -9,7 +9,7 @@ Partial Module AllCommonStuff
         sX = "Please ensure that the file you select is not open at present (eg in Excel)" & vbCrLf
         sX += vbCrLf & Space(40) & "Click OK to continue"
         iMsgR = MsgBox(sX, MsgBoxStyle.OkCancel, "Output File")
-        If iMsgR <> MsgBoxResult.Ok Then  'because 1 means OK
+        If iMsgR <> MsgBoxResult.Ok Then
             iRslt = 0 : Exit Sub
         End If
 
