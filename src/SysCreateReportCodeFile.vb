@@ -1,13 +1,3 @@
-Imports MYOB.AccountRight.SDK
-Imports MYOB.AccountRight.SDK.Contracts
-Imports MYOB.AccountRight.SDK.Communication
-Imports MYOB.AccountRight.SDK.Services
-Imports MYOB.AccountRight.SDK.Services.Filtering
-Imports MYOB.AccountRight.SDK.Services.GeneralLedger
-Imports System.IO
-Imports System
-Imports System.Drawing.Point
-
 Module SysCreateReportCodeFile
 
     Public Sub CreateReportCodeFile()
